@@ -80,7 +80,7 @@ Public Class frmMain
     End Sub
 
     Private Sub frmMain_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
-
+        CheckIfRegistered()
     End Sub
 
     Private Sub frmMain_Resize(sender As Object, e As System.EventArgs) Handles Me.Resize
@@ -277,6 +277,10 @@ Public Class frmMain
             sc.Add(cboVideoSource.Items(Ct))
         Next
         My.Settings.RecentSourceVideos = sc
+    End Sub
+
+    Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuExit.Click
+        Me.Close()
     End Sub
 
     ' Open About box

@@ -1,0 +1,13 @@
+''' <summary>
+''' Shows the program's title, version, copyright and description. OK closes it.
+''' </summary>
+Public Class About
+
+    Private Sub About_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Me.Text = "About " & My.Application.Info.Title
+        labelTitle.Text = My.Application.Info.Title
+        labelVersion.Text = "Version " & My.Application.Info.Version.ToString
+        labelCopyright.Text = My.Application.Info.Copyright
+        labelDescription.Text = My.Application.Info.Description
+    End Sub
+End Class
