@@ -1012,7 +1012,7 @@ Public Class clsEncoder : Implements IDisposable
         End If
         'release the graph
         If Not Graph Is Nothing Then
-            Marshal.ReleaseComObject(Me.Graph)
+            If Marshal.IsComObject(Me.Graph) Then Marshal.ReleaseComObject(Me.Graph)
             Me.Graph = Nothing
         End If
 

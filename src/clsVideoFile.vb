@@ -708,7 +708,7 @@ Public Class clsVideoFile
         If (Not Me.Graph Is Nothing) Then
             ' Every interface field is a cast of this one runtime callable wrapper, so releasing
             ' Graph drops the wrapper they all share. The other fields are only set to Nothing.
-            Marshal.ReleaseComObject(Me.Graph)
+            If Marshal.IsComObject(Me.Graph) Then Marshal.ReleaseComObject(Me.Graph)
             Me.Graph = Nothing
         End If
     End Sub

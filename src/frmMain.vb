@@ -335,7 +335,9 @@ Public Class frmMain
         If meChanging Then Exit Sub
 
         If Not OpenMediaFile(cboVideoSource.Text) Then
+            meChanging = True
             cboVideoSource.Items.Remove(cboVideoSource.Text)
+            meChanging = False
         End If
     End Sub
 
@@ -559,11 +561,11 @@ Public Class frmMain
         btnRun.Image = My.Resources.Play32
     End Sub
 
-    Private Sub btnPause_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnPause_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PauseToolStripMenuItem.Click
         PlayVideo()
     End Sub
 
-    Private Sub btnRun_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRun.Click
+    Private Sub btnRun_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRun.Click, PlayToolStripMenuItem.Click
         PlayVideo()
     End Sub
 
@@ -583,7 +585,7 @@ Public Class frmMain
         End If
     End Sub
 
-    Private Sub btnRewind_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRewind.Click
+    Private Sub btnRewind_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRewind.Click, RewindToolStripMenuItem.Click
         MediaRewind()
     End Sub
 
@@ -600,7 +602,7 @@ Public Class frmMain
         End If
     End Sub
 
-    Private Sub btnForward_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFastForward.Click
+    Private Sub btnForward_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFastForward.Click, FastForwardToolStripMenuItem.Click
         MediaForward()
     End Sub
 
@@ -614,7 +616,7 @@ Public Class frmMain
         End If
     End Sub
 
-    Private Sub btnStepBack_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStepBack.Click
+    Private Sub btnStepBack_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStepBack.Click, FrameBackToolStripMenuItem.Click
         MediaStepBack()
     End Sub
 
@@ -635,7 +637,7 @@ Public Class frmMain
         End If
     End Sub
 
-    Private Sub btnStep_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStep.Click
+    Private Sub btnStep_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStep.Click, FrameForwardToolStripMenuItem.Click
         MediaStep()
     End Sub
 
@@ -653,7 +655,7 @@ Public Class frmMain
         End If
     End Sub
 
-    Private Sub btnGotoStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGotoStart.Click
+    Private Sub btnGotoStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGotoStart.Click, GoToStartTimeToolStripMenuItem.Click
         MediaGotoStart()
     End Sub
 
@@ -670,7 +672,7 @@ Public Class frmMain
         End If
     End Sub
 
-    Private Sub btnGotoEnd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGotoEnd.Click
+    Private Sub btnGotoEnd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGotoEnd.Click, GoToStopTimeToolStripMenuItem.Click
         MediaGotoEnd()
     End Sub
 
@@ -714,7 +716,7 @@ Public Class frmMain
         End If
     End Sub
 
-    Private Sub btnClearStartEndPoints_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClearStartEndPoints.Click
+    Private Sub btnClearStartEndPoints_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClearStartEndPoints.Click, ClearStartAndStopTimesToolStripMenuItem.Click
         MediaClearStartStopTimes()
     End Sub
 
@@ -726,7 +728,7 @@ Public Class frmMain
         labelEnd.Text = labelVideoDuration.Text
     End Sub
 
-    Private Sub btnSetStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSetStart.Click
+    Private Sub btnSetStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSetStart.Click, SetStartTimeToolStripMenuItem.Click
         MediaSetEncoderStart()
     End Sub
 
@@ -741,7 +743,7 @@ Public Class frmMain
         End If
     End Sub
 
-    Private Sub btnSetEnd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSetEnd.Click
+    Private Sub btnSetEnd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSetEnd.Click, SetStopTimeToolStripMenuItem.Click
         MediaSetEncoderEnd()
     End Sub
 
@@ -1106,7 +1108,7 @@ Public Class frmMain
     ' Encoding
     ' --------
 
-    Private Sub btnEncode_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEncode.Click
+    Private Sub btnEncode_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEncode.Click, EncodeToolStripMenuItem.Click
         If encoding = False Then
             StartEncoding()
         Else
@@ -1695,7 +1697,7 @@ Public Class frmMain
             .chkMaximumEncodingSpeed.Checked = My.Settings.EncoderMaximumEncodingSpeed
             .chkUseColorSpace.Checked = My.Settings.EncoderUseColorSpace
             .txtFreeDiskSpaceLimit.Value = My.Settings.FreeDiskSpaceLimit
-            .chkNoUpsampling.Checked = My.Settings.EncoderUpsample
+            .chkNoUpsampling.Checked = Not My.Settings.EncoderUpsample
 
             If .ShowDialog() = Windows.Forms.DialogResult.OK Then
                 My.Settings.EncoderFrameRate = .cboFrameRate.SelectedIndex
@@ -1712,7 +1714,7 @@ Public Class frmMain
                 My.Settings.EncoderMaximumEncodingSpeed = .chkMaximumEncodingSpeed.Checked
                 My.Settings.EncoderUseColorSpace = .chkUseColorSpace.Checked
                 My.Settings.FreeDiskSpaceLimit = .txtFreeDiskSpaceLimit.Value
-                My.Settings.EncoderUpsample = .chkNoUpsampling.Checked
+                My.Settings.EncoderUpsample = Not .chkNoUpsampling.Checked
 
                 statusLabelVideoFormat.Text = GetEncoderCompression.ToString
                 statusLabelFrameRate.Text = GetEncoderFrameRate.ToString
