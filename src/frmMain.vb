@@ -1098,6 +1098,7 @@ Public Class frmMain
             ' FileInfo.Create creates the target or truncates an existing one, so a previous
             ' output is emptied here, before encoding begins.
             strm = inf.Create()
+            strm.Close()
         Catch ex As Exception
             MsgBox("Cannot write to target file: " & vbNewLine & vbNewLine & ex.Message, MsgBoxStyle.Critical)
             Return False

@@ -177,8 +177,9 @@ Namespace DirectShowLib
         End Sub
 
         Public Sub SetOwner(ByVal handle As IntPtr)
-            Removed()
             Dim owner As Control = Control.FromHandle(handle)
+            If window IsNot Nothing AndAlso owner IsNot Nothing AndAlso window.Parent Is owner Then Exit Sub
+            Removed()
             If owner Is Nothing Then Exit Sub
             For Each old As Control In owner.Controls.Cast(Of Control)().Where(Function(c) WindowTag.Equals(c.Tag)).ToArray()
                 owner.Controls.Remove(old)

@@ -1,0 +1,156 @@
+Imports spotqte.Files
+
+''' <summary>
+''' Importing subtitles through the Subtitles button, in each of the four formats.
+''' </summary>
+Public Class ImportTests
+    Implements IDisposable
+
+    Private ReadOnly form As spotqte.frmMain
+
+    Public Sub New()
+        Reset()
+        form = StartMain()
+        OpenClip(form, Make.Avi(250))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Reset()
+    End Sub
+
+    ''' <summary>
+    ''' Picks the file with the dialog's filter at filterIndex, keeps 25 fps for it, then gives the
+    ''' format's own dialogs their answers. Returns the messages shown.
+    ''' </summary>
+    Friend Shared Function Import(ByVal form As spotqte.frmMain, ByVal file As String, ByVal filterIndex As Integer, ByVal ParamArray answers() As Action(Of Form)) As List(Of String)
+        spotqte.My.MySettings.Default.LastSubtitleFileFilterIndex = filterIndex
+        Using d As New Dialogs({Dialogs.PickFile(file), Dialogs.Press("OK")}.Concat(answers).ToArray())
+            form.btnSubtitleSource.PerformClick()
+            Return d.Messages
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub SpotFilesKeepCuesAttributesAndForcedAlignment()
+        Dim file As String = Make.Spot({
+            New SpotSub With {.InCue = "00001000", .OutCue = "00001200", .Align = 2, .Italics = 1, .Outline = &H82, .Row = 9, .Text = "First line" & vbCrLf & "Second line", .Comment = "note"},
+            New SpotSub With {.InCue = "00001500", .OutCue = "00001700", .Align = 3, .Row = 1, .Text = "Two"},
+            New SpotSub With {.InCue = "00002000", .OutCue = "00002200", .Align = 1, .Row = 4, .Text = "Three", .ForcedAlign = "12000000000"}}, forcedAlign:=True)
+        Assert.Empty(Import(form, file, spotqte.Globals.FILTER_SPOT))
+        Assert.Equal(file, form.txtSubtitleSource.Text)
+        Assert.True(form.btnViewSubtitles.Enabled)
+        Assert.Equal(3, lstSubtitle.Count)
+        With lstSubtitle(0)
+            Assert.Equal({"00001000", "00001200", "First line" & vbCrLf & "Second line", "note"}, {.TimeIn, .TimeOut, .Text, .Comment})
+            Assert.Equal({0, 9, 2, &H82}, {.HAlign, .Row, .VAlign, .Outline})
+            Assert.True(.AllItalics)
+        End With
+        Assert.Equal({1, 0, &H80}, {lstSubtitle(1).HAlign, lstSubtitle(1).VAlign, lstSubtitle(1).Outline})
+        Assert.False(lstSubtitle(1).AllItalics)
+        Assert.Equal({2, 1}, {lstSubtitle(2).HAlign, lstSubtitle(2).VAlign})
+        Assert.Equal("12000000000", lstSubtitle(2).ForcedAlign)
+    End Sub
+
+    <Fact>
+    Public Sub ASpotFileWithTheWrongHeaderSizeIsRefused()
+        Dim file As String = Make.Spot({New SpotSub With {.InCue = "00001000", .OutCue = "00001200", .Text = "x"}}, headerLength:=150)
+        Assert.Equal({"This is not a valid Spot 4 file", "Unable to open " & file}, Import(form, file, spotqte.Globals.FILTER_SPOT, Dialogs.Press("OK"), Dialogs.Press("OK")))
+        Assert.Empty(lstSubtitle)
+        Assert.Equal("", form.txtSubtitleSource.Text)
+    End Sub
+
+    <Fact>
+    Public Sub AnotherFrameRateAsksWhetherToGoOn()
+        Dim file As String = Make.Spot({New SpotSub With {.InCue = "00001000", .OutCue = "00001200", .Text = "x"}})
+        spotqte.My.MySettings.Default.LastSubtitleFileFilterIndex = spotqte.Globals.FILTER_SPOT
+        Dim thirty As Action(Of Form) = Dialogs.Answer(Of spotqte.frmFileFrameRate)(Sub(f)
+                                                                                       Assert.Equal("25", f.cboFrameRate.Text)
+                                                                                       f.cboFrameRate.SelectedIndex = 4
+                                                                                       f.btnOK.PerformClick()
+                                                                                   End Sub)
+        Using d As New Dialogs(Dialogs.PickFile(file), thirty, Dialogs.Press("No"), Dialogs.PickFile(file), thirty, Dialogs.Press("Yes"))
+            form.btnSubtitleSource.PerformClick()
+            Assert.Equal("", form.txtSubtitleSource.Text)
+            Assert.Null(lstSubtitle)
+            form.mnuSubtitleSource.PerformClick()
+            Assert.Equal(2, d.Messages.Count)
+            Assert.StartsWith("The subtitle file frame rate (30) does not match the video source frame rate (25).", d.Messages(0))
+        End Using
+        Assert.Equal(file, form.txtSubtitleSource.Text)
+        Assert.Equal(1, lstSubtitle.Count)
+    End Sub
+
+    <Fact>
+    Public Sub PacRowsAreReadInTheCharacterSetOfTheirFont()
+        Dim file As String = Make.Pac({
+            (New Short() {0, 1012}, New Short() {0, 1200}, CByte(10), CByte(&H82), {(CByte(&H2), New Byte() {&H43, &H61, &H66, &HE9}), (CByte(&HA), New Byte() {&HE1, &HE2, &HE3})}),
+            (New Short() {0, 1300}, New Short() {0, 1400}, CByte(8), CByte(&H80), {(CByte(&H1), New Byte() {&H42, &H79, &H65})})})
+        Dim greekSecond As Action(Of Form) = Dialogs.Answer(Of spotqte.frmGetPACFontLanguages)(Sub(f)
+                                                                                                  Assert.Equal({"ROMANPAC", "ROMANPAC"}, {f.labelFontOne.Text, f.labelFontTwo.Text})
+                                                                                                  f.cboFontTwo.SelectedIndex = 1
+                                                                                                  f.btnOK.PerformClick()
+                                                                                              End Sub)
+        Assert.Empty(Import(form, file, spotqte.Globals.FILTER_PAC, greekSecond))
+        Assert.Equal(2, lstSubtitle.Count)
+        With lstSubtitle(0)
+            Assert.Equal({"00001012", "00001200", "Café" & vbCrLf & "αβγ"}, {.TimeIn, .TimeOut, .Text})
+            Assert.Equal({2, 0, 0, &H82}, {.HAlign, .Row, .VAlign, .Outline})
+        End With
+        Assert.Equal({"Bye", "00001300"}, {lstSubtitle(1).Text, lstSubtitle(1).TimeIn})
+        Assert.Equal({0, 3, 1}, {lstSubtitle(1).HAlign, lstSubtitle(1).Row, lstSubtitle(1).VAlign})
+    End Sub
+
+    <Fact>
+    Public Sub PacImportCanBeCancelledAndNeedsItsFirstByte()
+        Dim row As (Byte, Byte())() = {(CByte(&H2), New Byte() {&H41})}
+        Dim good As String = Make.Pac({(New Short() {0, 1012}, New Short() {0, 1200}, CByte(10), CByte(&H80), row)})
+        Assert.Empty(Import(form, good, spotqte.Globals.FILTER_PAC, Dialogs.Press("Cancel")))
+        Assert.Empty(lstSubtitle)
+        Assert.Equal("", form.txtSubtitleSource.Text)
+        Dim bad As String = Make.Pac({(New Short() {0, 1012}, New Short() {0, 1200}, CByte(10), CByte(&H80), row)}, firstByte:=2)
+        Assert.Equal({"Unable to open " & bad}, Import(form, bad, spotqte.Globals.FILTER_PAC, Dialogs.Press("OK"), Dialogs.Press("OK")))
+    End Sub
+
+    <Fact>
+    Public Sub EbuCommentsAndTextOverSeveralBlocksJoinTheirSubtitle()
+        Dim none As Byte() = {255, 255, 255, 255}
+        Dim file As String = Make.Ebu({
+            (CByte(254), none, none, CByte(0), CByte(1), Make.EbuText("A comment")),
+            (CByte(0), New Byte() {0, 0, 10, 12}, New Byte() {0, 0, 12, 0}, CByte(2), CByte(0), Make.EbuText("Line one", "Li")),
+            (CByte(255), New Byte() {0, 0, 10, 12}, New Byte() {0, 0, 12, 0}, CByte(2), CByte(0), Make.EbuText("ne two")),
+            (CByte(255), New Byte() {0, 0, 13, 0}, New Byte() {0, 0, 14, 0}, CByte(1), CByte(0), Make.EbuText("Only"))})
+        Assert.Empty(Import(form, file, spotqte.Globals.FILTER_EBU))
+        Assert.Equal(4, lstSubtitle.Count)
+        With lstSubtitle(2)
+            Assert.Equal({"00001012", "00001200", "Line one" & vbCrLf & "Line two", "A comment"}, {.TimeIn, .TimeOut, .Text, .Comment})
+            Assert.Equal(1, .HAlign)
+        End With
+        With lstSubtitle(3)
+            Assert.Equal({"00001300", "00001400", "Only", ""}, {.TimeIn, .TimeOut, .Text, .Comment})
+            Assert.Equal({2, 1}, {.HAlign, .Number})
+        End With
+        Assert.Null(lstSubtitle(1).Text)
+    End Sub
+
+    <Fact>
+    Public Sub SubRipTextIsReadInTheEncodingChosen()
+        Dim file As String = Make.Srt("1" & vbLf & "00:00:01,000 --> 00:00:02,520" & vbLf & "Grüße" & vbLf & "zwei" & vbLf & vbLf &
+                                      "2" & vbLf & "00:00:03,000 --> 00:00:04,000" & vbLf & "Ende" & vbLf & vbLf, New Text.UnicodeEncoding(False, False))
+        Dim chooseUnicode As Action(Of Form) = Dialogs.Answer(Of spotqte.frmGetFileEncoding)(Sub(f)
+                                                                                                Assert.Equal(0, f.cboEncoding.SelectedIndex)
+                                                                                                Assert.DoesNotContain("Grüße", f.txtPreview.Text)
+                                                                                                f.cboEncoding.SelectedIndex = 1
+                                                                                                Assert.Contains("Grüße" & vbCrLf & "zwei", f.txtPreview.Text)
+                                                                                                f.btnOK.PerformClick()
+                                                                                            End Sub)
+        Assert.Empty(Import(form, file, spotqte.Globals.FILTER_SRT, chooseUnicode))
+        Assert.Equal(2, lstSubtitle.Count)
+        With lstSubtitle(0)
+            Assert.Equal({"00000100", "00000213", "Grüße" & vbCrLf & "zwei"}, {.TimeIn, .TimeOut, .Text})
+            Assert.Equal({1, 2}, {.Number, .HAlign})
+        End With
+        Assert.Equal("Ende", lstSubtitle(1).Text)
+        Assert.Empty(Import(form, file, spotqte.Globals.FILTER_SRT, Dialogs.Press("Cancel")))
+        Assert.Empty(lstSubtitle)
+    End Sub
+End Class
