@@ -34,10 +34,14 @@ Public Class EncodeTests
     End Sub
 
     Private Function Encode(ByVal ParamArray answers() As Action(Of Form)) As List(Of String)
+        Return Encode(form.btnEncode, answers)
+    End Function
+
+    Private Function Encode(ByVal trigger As ToolStripItem, ByVal ParamArray answers() As Action(Of Form)) As List(Of String)
         Dim statuses As New List(Of String)
         Using d As New Dialogs(answers)
             d.OnTick = Sub() statuses.Add(form.statusLabel.Text)
-            form.btnEncode.PerformClick()
+            trigger.PerformClick()
             statuses.AddRange(d.Messages)
         End Using
         Return statuses
@@ -79,7 +83,7 @@ Public Class EncodeTests
         KeyDown(form, Keys.Subtract)
         KeyDown(form, Keys.NumPad9)
         KeyDown(form, Keys.Add)
-        Encode(Dialogs.Press("OK"))
+        Encode(form.EncodeToolStripMenuItem, Dialogs.Press("OK"))
         Assert.Equal(25, Make.Frames(target).Count)
         AssertShownFromTo(10, 24, WithSubtitle(Make.Frames(target)))
         Assert.Equal(25, Frame(form))

@@ -77,15 +77,21 @@ Public Class StartTests
     End Sub
 
     ''' <summary>
-    ''' Saved and read back, settings left at their defaults keep their values (Mono's provider
-    ''' alone writes them empty).
+    ''' Saved in one run and read in the next, settings left at their defaults keep their values
+    ''' (Mono's provider alone writes them empty).
     ''' </summary>
     <Fact>
     Public Sub SavedSettingsReadBackWhole()
-        Dim settings As spotqte.My.MySettings = spotqte.My.MySettings.Default
-        settings.EncoderVideoSize = 4
-        settings.Save()
-        settings.Reload()
+        Dim entry As String = Path.GetFileName(Reflection.Assembly.GetEntryAssembly().Location)
+        For Each folder As String In Directory.GetDirectories(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData))
+            For Each earlier As String In Directory.GetDirectories(folder, entry & "_*")
+                Directory.Delete(earlier, True)
+            Next
+        Next
+        Dim run As New spotqte.My.MySettings
+        run.EncoderVideoSize = 4
+        run.Save()
+        Dim settings As New spotqte.My.MySettings
         Assert.Equal(4, settings.EncoderVideoSize)
         Assert.Equal(Color.White, settings.RenderFontColor)
         Assert.Equal("Arial", settings.RenderFontName)
