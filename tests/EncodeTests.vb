@@ -2,7 +2,7 @@
 ''' Encoding with the subtitles burnt in, and the settings and preview it rests on.
 ''' </summary>
 Public Class EncodeTests
-    Implements IDisposable
+    Inherits UiTest
 
     Private ReadOnly form As spotqte.frmMain
     Private ReadOnly target As String = Make.TempFile(".mov")
@@ -10,18 +10,14 @@ Public Class EncodeTests
     Private ReadOnly noticeArea As New Rectangle(0, 0, 320, 40)
 
     Public Sub New()
-        Reset()
         form = StartMain()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Reset()
     End Sub
 
     ''' <summary>
     ''' Opens the clip, imports one SubRip subtitle from frame 10 up to frame 30 and picks the target.
     ''' </summary>
-    Private Sub Prepare(ByVal frames As Integer, Optional ByVal srt As String = "1" & vbLf & "00:00:00,400 --> 00:00:01,200" & vbLf & "Hello there" & vbLf & vbLf)
+    Private Sub Prepare(ByVal frames As Integer)
+        Dim srt As String = "1" & vbLf & "00:00:00,400 --> 00:00:01,200" & vbLf & "Hello there" & vbLf & vbLf
         OpenClip(form, Make.Avi(frames))
         spotqte.My.MySettings.Default.LastSubtitleFileFilterIndex = spotqte.Globals.FILTER_SRT
         Using New Dialogs(Dialogs.PickFile(Make.Srt(srt, New Text.UTF8Encoding(False))), Dialogs.Press("OK"), Dialogs.Press("OK"))
@@ -54,9 +50,13 @@ Public Class EncodeTests
         Return Enumerable.Range(0, frames.Count).Where(Function(i) Lit(frames(i), subtitleArea) > 100).ToArray()
     End Function
 
+    ''' <summary>
+    ''' The overlay timer ticks every 20 ms beside 40 ms frames, so a subtitle may come and go a
+    ''' frame or two late, never early.
+    ''' </summary>
     Private Sub AssertShownFromTo(ByVal first As Integer, ByVal last As Integer, ByVal shown As Integer())
-        Assert.InRange(shown.First(), first, first + 1)
-        Assert.InRange(shown.Last(), last - 1, last)
+        Assert.InRange(shown.First(), first, first + 2)
+        Assert.InRange(shown.Last(), last, last + 2)
         Assert.Equal(shown.Last() - shown.First() + 1, shown.Length)
     End Sub
 

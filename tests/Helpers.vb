@@ -95,6 +95,21 @@ Friend Class Dialogs
     End Function
 End Class
 
+''' <summary>
+''' Each test starts with no forms open and the settings at their defaults, and leaves none.
+''' </summary>
+Public MustInherit Class UiTest
+    Implements IDisposable
+
+    Protected Sub New()
+        Reset()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Reset()
+    End Sub
+End Class
+
 Friend Module Ui
     ''' <summary>
     ''' Runs the message loop until the condition holds or the time is up; returns the condition.

@@ -4,18 +4,13 @@ Imports spotqte.Files
 ''' Importing subtitles through the Subtitles button, in each of the four formats.
 ''' </summary>
 Public Class ImportTests
-    Implements IDisposable
+    Inherits UiTest
 
     Private ReadOnly form As spotqte.frmMain
 
     Public Sub New()
-        Reset()
         form = StartMain()
         OpenClip(form, Make.Avi(250))
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Reset()
     End Sub
 
     ''' <summary>

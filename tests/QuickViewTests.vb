@@ -4,22 +4,17 @@ Imports spotqte.Files
 ''' Viewing and editing the imported subtitles in Quick View.
 ''' </summary>
 Public Class QuickViewTests
-    Implements IDisposable
+    Inherits UiTest
 
     Private ReadOnly form As spotqte.frmMain
 
     Public Sub New()
-        Reset()
         form = StartMain()
         OpenClip(form, Make.Avi(250))
         ImportTests.Import(form, Make.Spot({
             New SpotSub With {.InCue = "00001000", .OutCue = "00001200", .Align = 2, .Outline = &H82, .Row = 9, .Text = "First line" & vbCrLf & "Second line"},
             New SpotSub With {.InCue = "00001500", .OutCue = "00001700", .Align = 3, .Row = 1, .Text = "Two"},
             New SpotSub With {.InCue = "00002000", .OutCue = "00002200", .Align = 1, .Row = 4, .Text = "Three"}}), spotqte.Globals.FILTER_SPOT)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Reset()
     End Sub
 
     ''' <summary>

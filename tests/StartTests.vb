@@ -2,15 +2,7 @@
 ''' Start, registration, About, Exit and the settings they read and keep.
 ''' </summary>
 Public Class StartTests
-    Implements IDisposable
-
-    Public Sub New()
-        Reset()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Reset()
-    End Sub
+    Inherits UiTest
 
     <Fact>
     Public Sub StartReadsSettingsAndActivationRefusesKeys()

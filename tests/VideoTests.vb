@@ -2,17 +2,12 @@
 ''' Opening a source video and playing it in the preview.
 ''' </summary>
 Public Class VideoTests
-    Implements IDisposable
+    Inherits UiTest
 
     Private ReadOnly form As spotqte.frmMain
 
     Public Sub New()
-        Reset()
         form = StartMain()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Reset()
     End Sub
 
     Private Function Window() As PictureBox
