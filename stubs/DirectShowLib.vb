@@ -2,7 +2,6 @@
 ' (no COM, no NuGet package). It holds the types and members spotqte uses, in the forms its
 ' call sites need. FilterGraph.vb has the graph that makes them work; what it does and does not
 ' do is written at its top and in the README.
-Imports System.Runtime.InteropServices
 
 Namespace DirectShowLib
 

@@ -8,10 +8,6 @@
 ' the owner control given through IVideoWindow.
 ' What it does not do: it decodes no pictures (each frame is a blank image of the header's size),
 ' plays no sound, knows no other file type, and registers nothing in a running object table.
-Imports System.Drawing
-Imports System.Threading
-Imports System.Windows.Forms
-Imports DirectShowLib.HResult
 
 Namespace DirectShowLib
 

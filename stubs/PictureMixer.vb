@@ -6,10 +6,6 @@
 ' drawn on it. Calls may come from any thread.
 ' What it does not do: the frames stay RGB whatever colour space is asked for (the name is only
 ' kept), and the extra buffer is only a kept flag.
-Imports System.Drawing
-Imports System.Drawing.Drawing2D
-Imports System.Drawing.Imaging
-Imports DirectShowLib
 
 Namespace PICTUREMIXERLib
 

@@ -6,9 +6,6 @@
 ' What it does not do: it writes no QuickTime movie, no audio, and uses none of the codec, rate or
 ' aspect settings. Its IRegistration stands in for a licence server and always refuses: no key
 ' is registered and none is accepted.
-Imports System.Drawing
-Imports System.Drawing.Imaging
-Imports DirectShowLib
 
 Namespace eWorker.QTEncoderLib
 

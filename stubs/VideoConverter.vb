@@ -2,9 +2,6 @@
 ' be had here). What it does: one video input and one output; SetConversionProps2 sets the output
 ' size, and every frame that passes through is scaled to it (bilinear, or high-quality bicubic for
 ' the sRGB resize mode). What it does not do: the interlace and field settings are only kept.
-Imports System.Drawing
-Imports System.Drawing.Drawing2D
-Imports DirectShowLib
 
 Namespace VIDEOCONVERTERLib
 

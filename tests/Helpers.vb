@@ -1,6 +1,3 @@
-Imports System.Reflection
-Imports System.Text
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>

@@ -1,5 +1,3 @@
-Imports spotqte.Files
-
 ''' <summary>
 ''' Importing subtitles through the Subtitles button, in each of the four formats.
 ''' </summary>

@@ -1,5 +1,3 @@
-Imports spotqte.Files
-
 ''' <summary>
 ''' Viewing and editing the imported subtitles in Quick View.
 ''' </summary>
