@@ -550,15 +550,15 @@ Namespace DirectShowLib
         End Sub
 
         ''' <summary>
-        ''' Sends the frame at the current position through the graph again.
+        ''' Sends the frame at the current position (the last one at the end) through the graph again.
         ''' </summary>
         Private Sub Repaint()
             Dim src As AviSource
             Dim time As Long
             SyncLock lock
                 src = source
-                time = position
-                If src Is Nothing OrElse time >= Duration() Then Exit Sub
+                time = Math.Min(position, Duration() - TimePerFrame())
+                If src Is Nothing OrElse time < 0 Then Exit Sub
             End SyncLock
             SyncLock delivering
                 src.Push(time, True)
