@@ -501,6 +501,7 @@ Namespace DirectShowLib
             End SyncLock
             Return S_OK
         End Function
+
         Private Function FindByName(ByVal name As String) As FilterBase
             Return filters.Find(Function(f) f.Name = name)
         End Function

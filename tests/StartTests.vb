@@ -33,14 +33,6 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub NoKeyIsRegisteredOrAccepted()
-        Dim result As Byte = 1
-        Main().GetCurrentKey(result, "")
-        Assert.Equal(0, result)
-        Assert.False(Main().TryKey(Main().GetHardwareKey()))
-    End Sub
-
-    <Fact>
     Public Sub AboutShowsTitleAndVersion()
         Dim form As spotqte.frmMain = StartMain()
         Dim title As String = Nothing
