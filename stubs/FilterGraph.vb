@@ -49,14 +49,13 @@ Namespace DirectShowLib
     End Class
 
     ''' <summary>
-    ''' What every filter of the stand-ins shares: a name, the graph it is in and its pins. A frame
+    ''' What every filter of the stand-ins shares: a name and its pins. A frame
     ''' reaching an input pin goes on through the output pins unchanged unless Receive is overridden.
     ''' </summary>
     Public MustInherit Class FilterBase
         Implements IBaseFilter
 
         Friend Name As String
-        Friend Graph As FilterGraph
         Friend ReadOnly Pins As New List(Of Pin)
 
         Friend Function AddPin(ByVal direction As PinDirection, ByVal kind As MediaKind) As Pin
@@ -392,7 +391,6 @@ Namespace DirectShowLib
                     hr = VFW_S_DUPLICATE_NAME
                 End If
                 filter.Name = name
-                filter.Graph = Me
                 filters.Add(filter)
                 Return hr
             End SyncLock
@@ -406,7 +404,6 @@ Namespace DirectShowLib
                     Disconnect(p)
                 Next
                 filters.Remove(filter)
-                filter.Graph = Nothing
                 If filter Is source Then source = Nothing
             End SyncLock
             filter.Removed()
@@ -660,8 +657,7 @@ Namespace DirectShowLib
         ''' Cues the frame at the current position, then stops.
         ''' </summary>
         Public Function StopWhenReady() As Integer Implements IMediaControl.StopWhenReady
-            EndStreaming(FilterState.Paused)
-            Repaint()
+            Pause()
             Return [Stop]()
         End Function
 
@@ -939,46 +935,39 @@ Namespace DirectShowLib
 #End Region
 
 #Region "IVideoWindow"
-        Private Function Renderer() As VideoRenderer
+        ''' <summary>
+        ''' Hands the call to the video renderer, which owns the window.
+        ''' </summary>
+        Private Function ToRenderer(ByVal apply As Action(Of VideoRenderer)) As Integer
+            Dim r As VideoRenderer
             SyncLock lock
-                Return filters.OfType(Of VideoRenderer)().FirstOrDefault()
+                r = filters.OfType(Of VideoRenderer)().FirstOrDefault()
             End SyncLock
+            If r Is Nothing Then Return E_NOINTERFACE
+            apply(r)
+            Return S_OK
         End Function
 
         Public Function put_Owner(ByVal Owner As IntPtr) As Integer Implements IVideoWindow.put_Owner
-            Dim r As VideoRenderer = Renderer()
-            If r Is Nothing Then Return E_NOINTERFACE
-            r.SetOwner(Owner)
-            Return S_OK
+            Return ToRenderer(Sub(r) r.SetOwner(Owner))
         End Function
 
         Public Function put_MessageDrain(ByVal Drain As IntPtr) As Integer Implements IVideoWindow.put_MessageDrain
-            Dim r As VideoRenderer = Renderer()
-            If r Is Nothing Then Return E_NOINTERFACE
-            r.MessageDrain = Drain
-            Return S_OK
+            Return ToRenderer(Sub(r) r.MessageDrain = Drain)
         End Function
 
         Public Function put_WindowStyle(ByVal WindowStyle As WindowStyle) As Integer Implements IVideoWindow.put_WindowStyle
-            Dim r As VideoRenderer = Renderer()
-            If r Is Nothing Then Return E_NOINTERFACE
-            r.Style = WindowStyle
-            Return S_OK
+            Return ToRenderer(Sub(r) r.Style = WindowStyle)
         End Function
 
         Public Function SetWindowPosition(ByVal Left As Integer, ByVal Top As Integer, ByVal Width As Integer, ByVal Height As Integer) As Integer Implements IVideoWindow.SetWindowPosition
-            Dim r As VideoRenderer = Renderer()
-            If r Is Nothing Then Return E_NOINTERFACE
-            r.SetPosition(New Rectangle(Left, Top, Width, Height))
-            Return S_OK
+            Return ToRenderer(Sub(r) r.SetPosition(New Rectangle(Left, Top, Width, Height)))
         End Function
 
         Public Function put_Visible(ByVal Visible As OABool) As Integer Implements IVideoWindow.put_Visible
-            Dim r As VideoRenderer = Renderer()
-            If r Is Nothing Then Return E_NOINTERFACE
-            r.SetVisible(Visible <> OABool.False)
-            Repaint()
-            Return S_OK
+            Dim hr As Integer = ToRenderer(Sub(r) r.SetVisible(Visible <> OABool.False))
+            If hr = S_OK Then Repaint()
+            Return hr
         End Function
 #End Region
     End Class
