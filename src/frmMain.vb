@@ -388,8 +388,7 @@ Public Class frmMain
             Return True
         Else
             MsgBox("Cannot render this media file: " & errText, vbCritical)
-            Video.StopGraph()
-            SetVideoPlayEnabledState(False)
+            ClearUpVideo()
             Return False
         End If
     End Function

@@ -42,6 +42,10 @@ Public Class VideoTests
         End Using
         Assert.False(form.cboVideoSource.Items.Contains(bad))
         Assert.False(form.btnRun.Enabled)
+        form.Left += 10
+        form.Width += 10
+        OpenClip(form, Make.Avi(250))
+        Assert.Equal("00:00:10:00", form.labelVideoDuration.Text)
     End Sub
 
     <Fact>
