@@ -459,10 +459,9 @@ Module Files
             'get the first subtitle
             FileGet(FileHandle, EBUFileRec)
 
-            ' An entry is added for every text block, including comment blocks and blocks that
-            ' carry part of a longer subtitle, so the list index stays equal to the block index.
-            ' Only blocks with EBN 255 receive cues, text and alignment; the others keep just
-            ' their Number.
+            ' An entry is added for every text block, so the list index stays equal to the block
+            ' index while the blocks are read. Only blocks with EBN 255 receive cues, text and
+            ' alignment; the entries of the others are removed after the loop.
             lstSubtitle.Add(New clsSubtitleTemplate)
             lstSubtitle(loopchar).Number = EBUFileRec.Num
 
@@ -560,6 +559,7 @@ Module Files
                 NextLine &= EBUFileRec.Title
             End If
         Next
+        lstSubtitle.RemoveAll(Function(entry) entry.Text Is Nothing)
 
         FileClose(FileHandle)
 
@@ -649,7 +649,7 @@ Module Files
                     ' number to match these integer cases, so "03" selects Greek. "00" selects the
                     ' Latin table with accent letters, 1 Cyrillic, 2 Arabic and 4 Hebrew. Any
                     ' other value produces nothing for bytes 160 to 255.
-                    Select Case subtitleCharset
+                    Select Case Val(subtitleCharset)
                         Case 0
                             Select Case currentCharacter
                                 Case Chr(&HA0)

@@ -30,10 +30,10 @@ Public Class EncodeTests
     End Sub
 
     Private Function Encode(ByVal ParamArray answers() As Action(Of Form)) As List(Of String)
-        Return Encode(form.btnEncode, answers)
+        Return Encode(form, form.btnEncode, answers)
     End Function
 
-    Private Function Encode(ByVal trigger As ToolStripItem, ByVal ParamArray answers() As Action(Of Form)) As List(Of String)
+    Friend Shared Function Encode(ByVal form As spotqte.frmMain, ByVal trigger As ToolStripItem, ByVal ParamArray answers() As Action(Of Form)) As List(Of String)
         Dim statuses As New List(Of String)
         Using d As New Dialogs(answers)
             d.OnTick = Sub() statuses.Add(form.statusLabel.Text)
@@ -83,7 +83,7 @@ Public Class EncodeTests
         KeyDown(form, Keys.Subtract)
         KeyDown(form, Keys.NumPad9)
         KeyDown(form, Keys.Add)
-        Encode(form.EncodeToolStripMenuItem, Dialogs.Press("OK"))
+        Encode(form, form.EncodeToolStripMenuItem, Dialogs.Press("OK"))
         Assert.Equal(25, Make.Frames(target).Count)
         AssertShownFromTo(10, 24, WithSubtitle(Make.Frames(target)))
         Assert.Equal(25, Frame(form))

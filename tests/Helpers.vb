@@ -336,14 +336,14 @@ Friend Module Make
     End Function
 
     ''' <summary>
-    ''' An EBU STL file: the 1024-byte header with code table "00", then one 128-byte text block
-    ''' per entry (extension block number, cues, justification, comment flag, text).
+    ''' An EBU STL file: the 1024-byte header with the code table given, then one 128-byte text
+    ''' block per entry (extension block number, cues, justification, comment flag, text).
     ''' </summary>
-    Public Function Ebu(ByVal blocks As (ebn As Byte, inCue As Byte(), outCue As Byte(), just As Byte, comment As Byte, text As Byte())()) As String
+    Public Function Ebu(ByVal blocks As (ebn As Byte, inCue As Byte(), outCue As Byte(), just As Byte, comment As Byte, text As Byte())(), Optional ByVal codeTable As String = "00") As String
         Dim file As String = TempFile(".stl")
         Using w As New BinaryWriter(IO.File.Create(file))
             Dim gsi As Byte() = Encoding.ASCII.GetBytes(New String(" "c, 1024))
-            Encoding.ASCII.GetBytes("850STL25.01 00").CopyTo(gsi, 0)
+            Encoding.ASCII.GetBytes("850STL25.01 " & codeTable).CopyTo(gsi, 0)
             w.Write(gsi)
             Dim number As Short = 0
             For Each b In blocks
@@ -369,10 +369,10 @@ Friend Module Make
     End Function
 
     ''' <summary>
-    ''' ASCII lines with the EBU line break, 8A, between them.
+    ''' Lines with the EBU line break, 8A, between them; each character is the byte of its code.
     ''' </summary>
     Public Function EbuText(ByVal ParamArray lines() As String) As Byte()
-        Return Encoding.ASCII.GetBytes(String.Join(vbTab, lines)).Select(Function(b) If(b = 9, CByte(&H8A), b)).ToArray()
+        Return Encoding.GetEncoding(28591).GetBytes(String.Join(vbTab, lines)).Select(Function(b) If(b = 9, CByte(&H8A), b)).ToArray()
     End Function
 
     Public Function Srt(ByVal text As String, ByVal encoding As Encoding) As String

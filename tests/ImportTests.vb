@@ -104,25 +104,44 @@ Public Class ImportTests
         Assert.Equal({"Unable to open " & bad}, Import(form, bad, spotqte.Globals.FILTER_PAC, Dialogs.Press("OK"), Dialogs.Press("OK")))
     End Sub
 
+    ''' <summary>
+    ''' The Latin table puts the accent C2 on the letter after it; in code table 03, Greek, E1 to E3
+    ''' are α, β and γ. A comment block and the first part of a longer subtitle leave no entry of
+    ''' their own, so the list can be viewed and encoded.
+    ''' </summary>
     <Fact>
     Public Sub EbuCommentsAndTextOverSeveralBlocksJoinTheirSubtitle()
         Dim none As Byte() = {255, 255, 255, 255}
         Dim file As String = Make.Ebu({
             (CByte(254), none, none, CByte(0), CByte(1), Make.EbuText("A comment")),
-            (CByte(0), New Byte() {0, 0, 10, 12}, New Byte() {0, 0, 12, 0}, CByte(2), CByte(0), Make.EbuText("Line one", "Li")),
-            (CByte(255), New Byte() {0, 0, 10, 12}, New Byte() {0, 0, 12, 0}, CByte(2), CByte(0), Make.EbuText("ne two")),
-            (CByte(255), New Byte() {0, 0, 13, 0}, New Byte() {0, 0, 14, 0}, CByte(1), CByte(0), Make.EbuText("Only"))})
+            (CByte(0), New Byte() {0, 0, 0, 10}, New Byte() {0, 0, 1, 0}, CByte(2), CByte(0), Make.EbuText("Line one", "Li")),
+            (CByte(255), New Byte() {0, 0, 0, 10}, New Byte() {0, 0, 1, 0}, CByte(2), CByte(0), Make.EbuText("ne two")),
+            (CByte(255), New Byte() {0, 0, 1, 5}, New Byte() {0, 0, 2, 0}, CByte(1), CByte(0), Make.EbuText("CafÂe £5 ±2°"))})
         Assert.Empty(Import(form, file, spotqte.Globals.FILTER_EBU))
-        Assert.Equal(4, lstSubtitle.Count)
-        With lstSubtitle(2)
-            Assert.Equal({"00001012", "00001200", "Line one" & vbCrLf & "Line two", "A comment"}, {.TimeIn, .TimeOut, .Text, .Comment})
+        Assert.Equal(2, lstSubtitle.Count)
+        With lstSubtitle(0)
+            Assert.Equal({"00000010", "00000100", "Line one" & vbCrLf & "Line two", "A comment"}, {.TimeIn, .TimeOut, .Text, .Comment})
             Assert.Equal(1, .HAlign)
         End With
-        With lstSubtitle(3)
-            Assert.Equal({"00001300", "00001400", "Only", ""}, {.TimeIn, .TimeOut, .Text, .Comment})
+        With lstSubtitle(1)
+            Assert.Equal({"00000105", "00000200", "Café £5 ±2°", ""}, {.TimeIn, .TimeOut, .Text, .Comment})
             Assert.Equal({2, 1}, {.HAlign, .Number})
         End With
-        Assert.Null(lstSubtitle(1).Text)
+        Dim rows As String()() = Nothing
+        QuickViewTests.View(form, Sub(f) rows = Enumerable.Range(0, f.SubtitleListView.Items.Count).Select(Function(i) QuickViewTests.Row(f, i)).ToArray())
+        Assert.Equal({"Line one¶Line two", "Café £5 ±2°"}, rows.Select(Function(r) r(1)).ToArray())
+        Dim target As String = Make.TempFile(".mov")
+        Using New Dialogs(Dialogs.PickFile(target))
+            form.btnVideoTarget.PerformClick()
+        End Using
+        KeyDown(form, Keys.NumPad9)
+        KeyDown(form, Keys.NumPad9)
+        KeyDown(form, Keys.Add)
+        Assert.Contains("Encoding complete", EncodeTests.Encode(form, form.btnEncode, Dialogs.Press("OK")))
+
+        Dim greek As String = Make.Ebu({(CByte(255), New Byte() {0, 0, 1, 0}, New Byte() {0, 0, 2, 0}, CByte(1), CByte(0), Make.EbuText("áâã"))}, "03")
+        Assert.Empty(Import(form, greek, spotqte.Globals.FILTER_EBU))
+        Assert.Equal("αβγ", lstSubtitle.Single().Text)
     End Sub
 
     <Fact>

@@ -20,6 +20,10 @@ Public Class QuickViewTests
     ''' follow), then closes it with OK.
     ''' </summary>
     Private Function View(ByVal steps As Action(Of spotqte.frmQuickView), ByVal ParamArray answers() As Action(Of Form)) As List(Of String)
+        Return View(form, steps, answers)
+    End Function
+
+    Friend Shared Function View(ByVal form As spotqte.frmMain, ByVal steps As Action(Of spotqte.frmQuickView), ByVal ParamArray answers() As Action(Of Form)) As List(Of String)
         Dim quickView As Action(Of Form) = Dialogs.Answer(Of spotqte.frmQuickView)(Sub(f)
                                                                                       steps(f)
                                                                                       f.btnOK.PerformClick()
@@ -30,7 +34,7 @@ Public Class QuickViewTests
         End Using
     End Function
 
-    Private Shared Function Row(ByVal f As spotqte.frmQuickView, ByVal index As Integer) As String()
+    Friend Shared Function Row(ByVal f As spotqte.frmQuickView, ByVal index As Integer) As String()
         Return f.SubtitleListView.Items(index).SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text).ToArray()
     End Function
 
