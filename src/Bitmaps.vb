@@ -31,9 +31,8 @@ Public Module Bitmaps
 
         gr.DrawImage(b, 0, 0, b.Width, b.Height)
         gr.Dispose()
-        bmp.Dispose()
 
-        Return b
+        Return bmp
     End Function
 
     Public Function Make32BitARGB(ByVal b As Bitmap) As Bitmap
@@ -47,25 +46,15 @@ Public Module Bitmaps
 
         gr.DrawImage(b, 0, 0, b.Width, b.Height)
         gr.Dispose()
-        bmp.Dispose()
 
-        Return b
+        Return bmp
     End Function
 
     Public Function Make8BitPNG(ByVal b As Bitmap) As Bitmap
-        ' Create a 8-bit bitmap 
-        Dim bmp As New Bitmap(b.Width, b.Height, PixelFormat.Format8bppIndexed)
+        ' Create a 8-bit copy. No Graphics can be made on an indexed bitmap, so Clone converts it.
+        Dim bmp As Bitmap = b.Clone(New Rectangle(0, 0, b.Width, b.Height), PixelFormat.Format8bppIndexed)
 
-        ' Create a Graphics object that refers to the bitmap. 
-        Dim gr As Graphics = Graphics.FromImage(bmp)
-
-        ' Copy the image.
-
-        gr.DrawImage(b, 0, 0, b.Width, b.Height)
-        gr.Dispose()
-        bmp.Dispose()
-
-        Return b
+        Return bmp
     End Function
 
     Public Function MakeBlackAndWhite32Bit(ByVal b As Bitmap) As Bitmap
@@ -94,7 +83,7 @@ Public Module Bitmaps
         Marshal.Copy(Scan0, pixels, 0, Size)
 
         For index = 0 To Size - 1 Step 4
-            curColor = Color.FromArgb(pixels(index + 0), pixels(index + 1), pixels(index + 2), pixels(index + 3))
+            curColor = Color.FromArgb(pixels(index + 3), pixels(index + 2), pixels(index + 1), pixels(index + 0))
 
             If curColor = topLeft Then
                 pixels(index + 0) = 255
@@ -139,18 +128,21 @@ Public Module Bitmaps
         Dim pixels(Size - 1) As Byte
         Marshal.Copy(Scan0, pixels, 0, Size)
 
-        For index = 0 To Size - 1 Step 3
-            curColor = Color.FromArgb(pixels(index + 0), pixels(index + 1), pixels(index + 2))
+        ' Row by row, so the padding at the end of each row is skipped.
+        For y As Integer = 0 To b.Height - 1
+            For index = y * stride To y * stride + b.Width * 3 - 1 Step 3
+                curColor = Color.FromArgb(pixels(index + 2), pixels(index + 1), pixels(index + 0))
 
-            If curColor = topLeft Then
-                pixels(index + 0) = 255
-                pixels(index + 1) = 255
-                pixels(index + 2) = 255
-            Else
-                pixels(index + 0) = 0
-                pixels(index + 1) = 0
-                pixels(index + 2) = 0
-            End If
+                If curColor = topLeft Then
+                    pixels(index + 0) = 255
+                    pixels(index + 1) = 255
+                    pixels(index + 2) = 255
+                Else
+                    pixels(index + 0) = 0
+                    pixels(index + 1) = 0
+                    pixels(index + 2) = 0
+                End If
+            Next
         Next
 
         Marshal.Copy(pixels, 0, Scan0, Size)
@@ -250,6 +242,7 @@ Public Module Bitmaps
         Marshal.Copy(pixels, 0, Scan0, Bytes)
         b.UnlockBits(bm_data)
         bSrc.UnlockBits(bm_data2)
+        bSrc.Dispose()
 
         Dim bm As Bitmap
         bm = New Bitmap(b.Width, b.Height, PixelFormat.Format32bppArgb)
@@ -283,7 +276,7 @@ Public Module Bitmaps
         ' Without LastPass the returned bitmap is a plain 32bpp copy of the filtered b.
         If LastPass Then
             For index = 0 To Bytes - 1 Step 4
-                curColor = Color.FromArgb(pixels3(index + 0), pixels3(index + 1), pixels3(index + 2), pixels3(index + 3))
+                curColor = Color.FromArgb(pixels3(index + 3), pixels3(index + 2), pixels3(index + 1), pixels3(index + 0))
 
                 If curColor = c Then
                     pixels3(index + 3) = 0
@@ -345,14 +338,16 @@ Public Module Bitmaps
         Dim pixels2(Bytes - 1) As Byte
         Marshal.Copy(Scan02, pixels2, 0, Bytes)
 
-        Dim nOffset As Integer = stride - (b.Width - 2) * 3
+        Dim nOffset As Integer
         Dim nWidth As Integer = b.Width - 2
         Dim nHeight As Integer = b.Height - 2
-        strideBytes = yStart * b.Width * 3 + xStart * 3
+        strideBytes = yStart * stride + xStart * 3
 
         'crop the render to the changed pixels
         If xWidth > 0 Then nWidth = xStart + xWidth
         If yHeight > 0 Then nHeight = yStart + yHeight
+        ' From the end of one row's windows to xStart on the next row.
+        nOffset = stride - (nWidth - xStart) * 3
 
         ' Held through the loops, the write-back and both UnlockBits calls; the LockBits calls
         ' above run outside it.
@@ -397,6 +392,7 @@ Public Module Bitmaps
             Marshal.Copy(pixels, 0, Scan0, Bytes)
             b.UnlockBits(bm_data)
             bSrc.UnlockBits(bm_data2)
+            bSrc.Dispose()
         End SyncLock
 
         Return b
@@ -434,16 +430,17 @@ Public Module Bitmaps
         Dim pixels2(Bytes - 1) As Byte
         Marshal.Copy(Scan02, pixels2, 0, Bytes)
 
-        ' 32bpp rows have no padding, so stride is 4 × width and this step is 8 bytes, the two
-        ' skipped border pixels. Example: width 10 gives stride 40.
-        Dim nOffset As Integer = stride - (b.Width - 2) * 4
+        Dim nOffset As Integer
         Dim nWidth As Integer = b.Width - 2
         Dim nHeight As Integer = b.Height - 2
-        strideBytes = yStart * b.Width * 4 + xStart * 4
+        strideBytes = yStart * stride + xStart * 4
 
         'crop the render to the changed pixels
         If xWidth > 0 Then nWidth = xStart + xWidth
         If yHeight > 0 Then nHeight = yStart + yHeight
+        ' 32bpp rows have no padding, so stride is 4 × width. Over the full width this step is 8
+        ' bytes, the two skipped border pixels; a crop also skips the columns outside it.
+        nOffset = stride - (nWidth - xStart) * 4
 
         SyncLock SyncLockBitmaps
             For y = yStart To nHeight - 1
@@ -498,6 +495,7 @@ Public Module Bitmaps
             Marshal.Copy(pixels, 0, Scan0, Bytes)
             b.UnlockBits(bm_data)
             bSrc.UnlockBits(bm_data2)
+            bSrc.Dispose()
         End SyncLock
 
         Return b
@@ -550,7 +548,7 @@ Public Module Bitmaps
         B = 0
         i = 0
         SyncLock SyncLockBitmaps
-            For trans = 0 To BytesColorOne - 1 - 4 Step 4
+            For trans = 0 To BytesColorOne - 1 Step 4
                 ' Channels equal in both layers become 0. Example: red 255 over red 255 gives 0,
                 ' while 255 over 0 stays 255.
                 pixelcolorDest(trans + B) = pixelcolorOne(trans + B) Xor pixelcolorTwo(trans + B)
@@ -592,8 +590,8 @@ Public Module Bitmaps
         Dim pixels(Size - 1) As Byte
         Marshal.Copy(Scan0, pixels, 0, Size)
 
-        For index As Integer = 0 To Size - 1 - 4 Step 4
-            curColor = Color.FromArgb(pixels(index), pixels(index + 1), pixels(index + 2), pixels(index + 3))
+        For index As Integer = 0 To Size - 1 Step 4
+            curColor = Color.FromArgb(pixels(index + 3), pixels(index + 2), pixels(index + 1), pixels(index))
 
             If curColor = topLeft Then
                 pixels(index + 3) = 0
@@ -646,7 +644,7 @@ Public Module Bitmaps
         g = 1
         bl = 0
 
-        For index As Integer = 0 To Size - 1 - 4 Step 4
+        For index As Integer = 0 To Size - 1 Step 4
             ' Bytes are passed as A, R, G, B to match the B, G, R, A buffer order.
             curColor = Color.FromArgb(pixels(index + 3), pixels(index + r), pixels(index + g), pixels(index + bl))
 
@@ -701,7 +699,7 @@ Public Module Bitmaps
         g = 1
         bl = 0
 
-        For index As Integer = 0 To Size - 1 - 4 Step 4
+        For index As Integer = 0 To Size - 1 Step 4
             If pixels(index + 3) = alphaIn Then
                 curColor = Color.FromArgb(pixels(index + 3), pixels(index + r), pixels(index + g), pixels(index + bl))
                 ' GetSaturation lies in 0..1, so the result stays within 191..255. Example:
@@ -748,7 +746,7 @@ Public Module Bitmaps
         Dim pixels(Size - 1) As Byte
         Marshal.Copy(Scan0, pixels, 0, Size)
 
-        For index As Integer = 0 To Size - 1 - 4 Step 4
+        For index As Integer = 0 To Size - 1 Step 4
             ' Three-argument FromArgb sets alpha to 255, so pixel alpha plays no part in the test.
             curColor = Color.FromArgb(pixels(index + 2), pixels(index + 1), pixels(index + 0))
 
@@ -841,7 +839,7 @@ Public Module Bitmaps
         Dim pixels2(Bytes - 1) As Byte
         Marshal.Copy(Scan02, pixels2, 0, Bytes)
 
-        ' Same 8-byte row step as in BlurBitmapSrc32.
+        ' The 8-byte row step of BlurBitmapSrc32 over the full width.
         Dim nOffset As Integer = stride - (b.Width - 2) * 4
         Dim nWidth As Integer = b.Width - 2
         Dim nHeight As Integer = b.Height - 2
@@ -886,6 +884,7 @@ Public Module Bitmaps
         Marshal.Copy(pixels, 0, Scan0, Bytes)
         b.UnlockBits(bm_data)
         bSrc.UnlockBits(bm_data2)
+        bSrc.Dispose()
 
         Return b
 

@@ -130,6 +130,8 @@ Module Globals
         bmpSourceHeight *= hScale
 
         Dim fB As New Font(My.Settings.RenderFontName, fontSize, FontStyle.Regular, GraphicsUnit.Pixel)
+        ' fB is pointed at fi or fS in the character loops, so this keeps the font to dispose.
+        Dim fRegular As Font = fB
         ' this font is used to measure for bounding boxes. Italics need to be set relative to the other text
         Dim fS As New Font(My.Settings.RenderFontName, fontSize, FontStyle.Regular, GraphicsUnit.Pixel)
         Dim fi As New Font(My.Settings.RenderFontName, fontSize, FontStyle.Italic, GraphicsUnit.Pixel)
@@ -337,6 +339,8 @@ Module Globals
 
                     Gr.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighQuality
                     Gr.DrawPath(BorderpenP1, p1)
+                    BorderpenP1.Dispose()
+                    p1.Dispose()
 
                     nextWidth = textSize.Width
                     textWidth += nextWidth + characterSpacing
@@ -355,7 +359,7 @@ Module Globals
             ' iterative blurring allows feathering
             Dim bM As New Bitmaps.Matrix()
             bM.SetHigh()
-            For iter As Integer = 1 To CInt(blurborder)
+            For iter As Integer = 1 To My.Settings.RenderBorderBlur
                 bW = BlurBitmapSrc32(bW, bM, 0, r(0).Y, 0, 0)
             Next iter
         End If
@@ -462,6 +466,7 @@ Module Globals
 
                 Gr.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighQuality
                 Gr.FillPath(WhiteSolidBrush, p1)
+                p1.Dispose()
 
                 nextWidth = textSize.Width
                 textWidth += nextWidth + characterSpacing
@@ -481,8 +486,11 @@ Module Globals
         ' Tidy up
         fS.Dispose()
         fi.Dispose()
-        fB.Dispose()
+        fRegular.Dispose()
         Gr.Dispose()
+        WhiteSolidBrush.Dispose()
+        BorderSolidBrush.Dispose()
+        SolidBrushBox.Dispose()
 
         xPos = textBounds.X
         yPos = textBounds.Y
