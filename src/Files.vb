@@ -575,9 +575,13 @@ Module Files
     Private Sub GetEBUHeader(ByVal Filename As String, ByRef subtitleCharset As String)
         Dim FileHandle As Integer = FreeFile()
         Dim EBUFileHeader As EBU_FILE_HEADER
-        FileOpen(FileHandle, Filename, OpenMode.Random)
-        FileGet(FileHandle, EBUFileHeader)
-        FileClose(FileHandle)
+        ' One record of the header's own 1024 bytes; the default record of 128 is too short.
+        FileOpen(FileHandle, Filename, OpenMode.Random, , , Len(EBUFileHeader))
+        Try
+            FileGet(FileHandle, EBUFileHeader)
+        Finally
+            FileClose(FileHandle)
+        End Try
         subtitleCharset = EBUFileHeader.CCT
     End Sub
 
@@ -980,6 +984,10 @@ Module Files
                                             efFront = "Ŭ"
                                         Case "u"
                                             efFront = "ŭ"
+                                        Case Else
+                                            efFront = "˘"
+                                            ' Don't swollow the next character
+                                            loopChar -= 1
                                     End Select
                                     loopChar += 1
                                 Case Chr(&HC7)
@@ -1005,7 +1013,7 @@ Module Files
                                         Case "Z"
                                             efFront = "Ż"
                                         Case Else
-                                            efFront = Chr(&HFF)
+                                            efFront = "˙"
                                             ' Don't swollow the next character
                                             loopChar -= 1
                                     End Select
@@ -1119,7 +1127,7 @@ Module Files
                                             efFront = "Ű"
 
                                         Case Else
-                                            efFront = "½"
+                                            efFront = "˝"
                                             ' Don't swollow the next character
                                             loopChar -= 1
                                     End Select
@@ -1248,6 +1256,10 @@ Module Files
                                             efFront = ChrW(ANSIGreekToUnicode(&HFD))
                                         Case Chr(&HFE)
                                             efFront = ChrW(ANSIGreekToUnicode(&HFE))
+                                        Case Else
+                                            ' The accent alone; the next character gets its own pass.
+                                            efFront = ChrW(ANSIGreekToUnicode(Asc(currentCharacter)))
+                                            loopChar -= 1
                                     End Select
                                     loopChar += 1
                                 Case Chr(&HA8)
@@ -1264,6 +1276,9 @@ Module Files
                                             efFront = ChrW(ANSIGreekToUnicode(&HDB))
                                         Case Chr(&HF5), Chr(&HFB)
                                             efFront = ChrW(ANSIGreekToUnicode(&HFB))
+                                        Case Else
+                                            efFront = ChrW(ANSIGreekToUnicode(&HA8))
+                                            loopChar -= 1
                                     End Select
                                     loopChar += 1
                                     '5.4.1.2.9 NSC by turning these next two off
@@ -1558,6 +1573,8 @@ Module Files
                                     efFront = ChrW(ANSICyrillicToUnicode(&HC0))
                                 Case Chr(&HB1)
                                     efFront = ChrW(ANSICyrillicToUnicode(&HC1))
+                                Case Chr(&HB2)
+                                    efFront = ChrW(ANSICyrillicToUnicode(&HC2))
                                 Case Chr(&HB3)
                                     efFront = ChrW(ANSICyrillicToUnicode(&HC3))
                                     'NSC via switching off the next two lines
@@ -2847,16 +2864,17 @@ Module Files
                     ' create record and insert it
                     lstSubtitle.Add(New clsSubtitleTemplate)
                     ' Number comes from the block's position after splitting, not from the number
-                    ' written in lines(0).
-                    lstSubtitle(y).Number = y + 1
+                    ' written in lines(0). A block without text adds no entry, so the entry is
+                    ' the last one in the list, not the one at the block's position.
+                    lstSubtitle(lstSubtitle.Count - 1).Number = y + 1
                     ' A timing line without " --> " splits into a single element. Indexing
                     ' timing(1) then throws, and the Catch returns False.
-                    lstSubtitle(y).TimeIn = Utils.UnformatCues(Utils.SubripMSToFrames(timing(0)))
-                    lstSubtitle(y).TimeOut = Utils.UnformatCues(Utils.SubripMSToFrames(timing(1)))
-                    lstSubtitle(y).Text = strSUBS
+                    lstSubtitle(lstSubtitle.Count - 1).TimeIn = Utils.UnformatCues(Utils.SubripMSToFrames(timing(0)))
+                    lstSubtitle(lstSubtitle.Count - 1).TimeOut = Utils.UnformatCues(Utils.SubripMSToFrames(timing(1)))
+                    lstSubtitle(lstSubtitle.Count - 1).Text = strSUBS
                     ' SubRip carries no alignment, so each entry gets the default alignment from
                     ' the application settings.
-                    lstSubtitle(y).HAlign = My.Settings.DefaultSubtitleAlignment
+                    lstSubtitle(lstSubtitle.Count - 1).HAlign = My.Settings.DefaultSubtitleAlignment
                     ' strSUBS builds up with +=, so it must be reset here, or the next block would
                     ' start with this one's text.
                     strSUBS = ""

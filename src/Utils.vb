@@ -893,20 +893,20 @@ Module Utils
     End Sub
 
     Public Sub DeleteLine(ByVal tb As RichTextBox)
-        ' Same steps as the TextBox overload.
+        ' Same steps as the TextBox overload, but a rich text box ends its lines with vbLf alone.
         Dim lFirstLineChar As Integer = SendMessage(tb.Handle, EM_LINEINDEX, -1, 0)
         Dim lLineLength As Integer = SendMessage(tb.Handle, EM_LINELENGTH, -1, 0)
         tb.SelectionStart = lFirstLineChar
-        Dim Ahead As String = Mid(tb.Text, tb.SelectionStart + lLineLength + 1, 2)
-        If Ahead = vbCrLf Then
-            tb.SelectionLength = lLineLength + 2
+        Dim Ahead As String = Mid(tb.Text, tb.SelectionStart + lLineLength + 1, 1)
+        If Ahead = vbLf Then
+            tb.SelectionLength = lLineLength + 1
         Else
             tb.SelectionLength = lLineLength
         End If
 
         tb.SelectedText = ""
-        If Right(tb.Text, 2) = vbCrLf Then
-            tb.Text = Left(tb.Text, Len(tb.Text) - 2)
+        If Right(tb.Text, 1) = vbLf Then
+            tb.Text = Left(tb.Text, Len(tb.Text) - 1)
         End If
 
     End Sub
@@ -928,9 +928,10 @@ Module Utils
         For i = CurPos + 1 To Len(tb.Text)
             Select Case (Asc(Mid(tb.Text, i, 1)))
                 Case 13
-                    tb.SelectionLength = i - CurPos
+                    ' Stops before the CR LF pair; right before it, the pair alone is deleted.
+                    tb.SelectionLength = i - CurPos - 1
                     If tb.SelectionLength = 0 Then
-                        tb.SelectionLength = 1
+                        tb.SelectionLength = 2
                     End If
                     Exit For
                 Case 10, 44, 46, 33, 63, 59, 58
@@ -944,9 +945,10 @@ Module Utils
                     Exit For
                 Case 32
                     ' A space ends the word, and this loop stretches the selection over the whole
-                    ' run of spaces after it, so the word and its trailing spaces go together.
+                    ' run of spaces after it, so the word and its trailing spaces go together,
+                    ' up to the end of the text when the spaces run that far.
                     For j = 1 To Len(tb.Text)
-                        If Asc(Mid(tb.Text, i + j, 1)) <> 32 Then
+                        If i + j > Len(tb.Text) OrElse Asc(Mid(tb.Text, i + j, 1)) <> 32 Then
                             tb.SelectionLength = i + j - CurPos - 1
                             Exit For
                         End If
@@ -977,9 +979,10 @@ Module Utils
         For i = CurPos + 1 To Len(tb.Text)
             Select Case (Asc(Mid(tb.Text, i, 1)))
                 Case 13
-                    tb.SelectionLength = i - CurPos
+                    ' Stops before the CR LF pair; right before it, the pair alone is deleted.
+                    tb.SelectionLength = i - CurPos - 1
                     If tb.SelectionLength = 0 Then
-                        tb.SelectionLength = 1
+                        tb.SelectionLength = 2
                     End If
                     Exit For
                 Case 10, 44, 46, 33, 63, 59, 58
@@ -990,7 +993,7 @@ Module Utils
                     Exit For
                 Case 32
                     For j = 1 To Len(tb.Text)
-                        If Asc(Mid(tb.Text, i + j, 1)) <> 32 Then
+                        If i + j > Len(tb.Text) OrElse Asc(Mid(tb.Text, i + j, 1)) <> 32 Then
                             tb.SelectionLength = i + j - CurPos - 1
                             Exit For
                         End If
@@ -1084,6 +1087,7 @@ Module Utils
         sf.FormatFlags = StringFormatFlags.FitBlackBox Or StringFormatFlags.MeasureTrailingSpaces Or StringFormatFlags.LineLimit Or StringFormatFlags.NoClip
         Dim sizeF As New SizeF()
         sizeF = g.MeasureString(szText, f, Int32.MaxValue, sf)
+        sf.Dispose()
         Return (sizeF)
     End Function
 

@@ -92,7 +92,7 @@ Module clsPACReader
         End If
         Dim res As Integer = UniPACOpen(uniPacHandle)
         Console.WriteLine("OpenUniPAC returned " & res)
-        PACIsOpen = True
+        PACIsOpen = (res = 0)
     End Sub
 
     Public Sub CloseUniPAC()
@@ -113,13 +113,14 @@ Module clsPACReader
         Dim ColMarker As Integer = &H57
         Dim header As Byte()
         Try
-            br = New BinaryReader(File.Open(filename, FileMode.Open))
+            br = New BinaryReader(File.Open(filename, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
         Catch ex As Exception
             Return False
         End Try
         header = br.ReadBytes(20)
         ''header doesnt need decoding, its just binary values
         If header(0) <> &H1 Then
+            br.Close()
             Return False
         End If
 
@@ -141,7 +142,7 @@ Module clsPACReader
             Dim CAPSubtitle As String
 
             psh.label = br.ReadInt16()
-            psh.qualifier = br.ReadChar()
+            psh.qualifier = ChrW(br.ReadByte())
             psh.inTime1 = br.ReadInt16()
             psh.inTime2 = br.ReadInt16()
             psh.outTime1 = br.ReadInt16()
@@ -191,6 +192,7 @@ Module clsPACReader
                                     Dim ress As Integer = UniPACCreateTranscoder(uniPacHandle, transcoderHandle, fontOneCharset)
                                 Catch ex As Exception
                                     Console.WriteLine("Failed to create transcoder handle: " & ex.Message)
+                                    br.Close()
                                     Return False
                                 End Try
                             Else
@@ -198,6 +200,7 @@ Module clsPACReader
                                     Dim ress As Integer = UniPACCreateTranscoder(uniPacHandle, transcoderHandle, fontTwoCharset)
                                 Catch ex As Exception
                                     Console.WriteLine("Failed to create transcoder handle: " & ex.Message)
+                                    br.Close()
                                     Return False
                                 End Try
                             End If
@@ -206,7 +209,7 @@ Module clsPACReader
                     Case &H1F
                         Select Case dataBytes(cLoop + 1)
                             Case ByteMarker
-                                Dim UTF8bytes As Byte()
+                                Dim UTF8bytes As Byte() = {}
                                 Dim ii As Integer = 0
                                 While True
                                     If cLoop + ii + 4 < dataBytes.Length - 1 Then
@@ -231,7 +234,7 @@ Module clsPACReader
                                     End If
                                 End While
                             Case HAlignMarker
-                                Dim UTF8Comment As Byte()
+                                Dim UTF8Comment As Byte() = {}
                                 Dim ii As Integer = 0
                                 While True
                                     If cLoop + ii + 2 < dataBytes.Length Then

@@ -102,6 +102,12 @@ Public Class ImportTests
         Assert.Equal("", form.txtSubtitleSource.Text)
         Dim bad As String = Make.Pac({(New Short() {0, 1012}, New Short() {0, 1200}, CByte(10), CByte(&H80), row)}, firstByte:=2)
         Assert.Equal({"Unable to open " & bad}, Import(form, bad, spotqte.Globals.FILTER_PAC, Dialogs.Press("OK"), Dialogs.Press("OK")))
+        ' Empty UTF-8 text (1F EF) and comment (1F 43) runs, in a file another reader holds open.
+        Dim markers As String = Make.Pac({(New Short() {0, 1012}, New Short() {0, 1200}, CByte(10), CByte(&H80), {(CByte(&H2), New Byte() {&H1F, &HEF, 0, 0, &H2E, &H41, &H1F, &H43, &H2E, &H42})})})
+        Using IO.File.Open(markers, FileMode.Open, FileAccess.Read, FileShare.Read)
+            Assert.Empty(Import(form, markers, spotqte.Globals.FILTER_PAC, Dialogs.Press("OK")))
+        End Using
+        Assert.Equal({"AB", ""}, {lstSubtitle.Single().Text, lstSubtitle.Single().Comment})
     End Sub
 
     ''' <summary>
@@ -139,9 +145,12 @@ Public Class ImportTests
         KeyDown(form, Keys.Add)
         Assert.Contains("Encoding complete", EncodeTests.Encode(form, form.btnEncode, Dialogs.Press("OK")))
 
-        Dim greek As String = Make.Ebu({(CByte(255), New Byte() {0, 0, 1, 0}, New Byte() {0, 0, 2, 0}, CByte(1), CByte(0), Make.EbuText("áâã"))}, "03")
+        Dim greek As String = Make.Ebu({(CByte(255), New Byte() {0, 0, 1, 0}, New Byte() {0, 0, 2, 0}, CByte(1), CByte(0), Make.EbuText("áâã´A¨B"))}, "03")
         Assert.Empty(Import(form, greek, spotqte.Globals.FILTER_EBU))
-        Assert.Equal("αβγ", lstSubtitle.Single().Text)
+        Assert.Equal("αβγ΄A¨B", lstSubtitle.Single().Text)
+        Dim cyrillic As String = Make.Ebu({(CByte(255), New Byte() {0, 0, 1, 0}, New Byte() {0, 0, 2, 0}, CByte(1), CByte(0), Make.EbuText("°±²"))}, "01")
+        Assert.Empty(Import(form, cyrillic, spotqte.Globals.FILTER_EBU))
+        Assert.Equal("АБВ", lstSubtitle.Single().Text)
     End Sub
 
     <Fact>
@@ -164,5 +173,8 @@ Public Class ImportTests
         Assert.Equal("Ende", lstSubtitle(1).Text)
         Assert.Empty(Import(form, file, spotqte.Globals.FILTER_SRT, Dialogs.Press("Cancel")))
         Assert.Empty(lstSubtitle)
+        Dim noText As String = Make.Srt("1" & vbLf & "00:00:01,000 --> 00:00:02,000" & vbLf & vbLf & "2" & vbLf & "00:00:03,000 --> 00:00:04,000" & vbLf & "Ende" & vbLf & vbLf, Text.Encoding.ASCII)
+        Assert.Empty(Import(form, noText, spotqte.Globals.FILTER_SRT, Dialogs.Press("OK")))
+        Assert.Equal({"Ende", "00000300"}, {lstSubtitle.Single().Text, lstSubtitle.Single().TimeIn})
     End Sub
 End Class
