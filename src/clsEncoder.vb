@@ -218,6 +218,7 @@ Public Class clsEncoder : Implements IDisposable
             Dim qtIn0 As IPin = DsFindPin.ByDirection(qtFilter, PinDirection.Input, 0)
 
             hr = Graph.Connect(audioOut, qtIn0)
+            DsError.ThrowExceptionForHR(hr)
 
             Log("Connected audio decoder to audio encoder")
 
@@ -405,6 +406,7 @@ Public Class clsEncoder : Implements IDisposable
             Dim qtIn0 As IPin = DsFindPin.ByDirection(qtFilter, PinDirection.Input, 0)
 
             hr = Graph.Connect(audioOut, qtIn0)
+            DsError.ThrowExceptionForHR(hr)
 
             Log("Connected audio decoder to audio encoder")
 
@@ -451,9 +453,9 @@ Public Class clsEncoder : Implements IDisposable
         Return outFrames
     End Function
     ''' <summary>
-    ''' The encoder reports the size as a Long, which is narrowed to Integer on return.
+    ''' The encoder reports the size as a Long, which is returned whole.
     ''' </summary>
-    Public Function GetOutputFileSize() As Integer
+    Public Function GetOutputFileSize() As Long
         Dim fs As Long
         encodeStatus.GetOutputFileSize(fs)
         Return fs
@@ -727,14 +729,17 @@ Public Class clsEncoder : Implements IDisposable
         DsError.ThrowExceptionForHR(hr)
     End Sub
     Public Sub Pause()
-        ' Pause can return a nonzero success code while the transition is still in progress. The
-        ' loop polls GetState until the graph reports Paused, which leaves hr at 0.
+        ' Pause returns S_FALSE (1) while the transition is still in progress. The loop then waits
+        ' on GetState while it reports the state as intermediate, for at most 5 seconds. A failure
+        ' from either call ends the wait and throws below.
         hr = MediaControl.Pause()
-        If hr <> 0 Then
+        If hr = 1 Then
             Dim curState As FilterState
+            Dim tries As Integer
             Do
-                hr = MediaControl.GetState(0, curState)
-            Loop While hr <> 0 OrElse curState <> FilterState.Paused
+                hr = MediaControl.GetState(100, curState)
+                tries += 1
+            Loop While hr = DsResults.S_StateIntermediate AndAlso tries < 50
 
         End If
         DsError.ThrowExceptionForHR(hr)
@@ -954,6 +959,7 @@ Public Class clsEncoder : Implements IDisposable
                 Marshal.ReleaseComObject(filt)
             Next
             If Not DsRot Is Nothing Then
+                DsRot.Dispose()
                 DsRot = Nothing
             End If
         Catch ex As Exception
@@ -973,12 +979,26 @@ Public Class clsEncoder : Implements IDisposable
             Me.MediaControl = Nothing
         End If
 
+        ' The mixer, converter, tee and encoder were each created on their own, so releasing the
+        ' graph does not release them. The encoder holds the output file until it is released.
         If Not Me.picMixer Is Nothing Then
+            If Marshal.IsComObject(Me.picMixer) Then Marshal.ReleaseComObject(Me.picMixer)
             Me.picMixer = Nothing
         End If
 
         If Not Me.videoConverter Is Nothing Then
+            If Marshal.IsComObject(Me.videoConverter) Then Marshal.ReleaseComObject(Me.videoConverter)
             Me.videoConverter = Nothing
+        End If
+
+        If Not Me.infTeeFlt Is Nothing Then
+            If Marshal.IsComObject(Me.infTeeFlt) Then Marshal.ReleaseComObject(Me.infTeeFlt)
+            Me.infTeeFlt = Nothing
+        End If
+
+        If Not Me.qt Is Nothing Then
+            If Marshal.IsComObject(Me.qt) Then Marshal.ReleaseComObject(Me.qt)
+            Me.qt = Nothing
         End If
 
         ' Free video window
@@ -1358,7 +1378,7 @@ Public Class clsEncoder : Implements IDisposable
         Return False
     End Function
     Public Sub AddOutlineText(ByVal szText As String, _
-    ByVal nFontsize As Long, ByVal nCookie As UInteger)
+    ByVal nFontsize As Long, ByRef nCookie As UInteger)
         Dim ts As PICTUREMIXERLib.tagSIZE
         Dim oProperties As PICTUREMIXERLib.OVERLAY_PROPS
         oProperties.bShow = -1

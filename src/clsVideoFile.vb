@@ -119,6 +119,7 @@ Public Class clsVideoFile
             Return False
         Finally
             'Free whats been used in the dummy graph
+            If Not Me.dummyGraph Is Nothing AndAlso Marshal.IsComObject(Me.dummyGraph) Then Marshal.ReleaseComObject(Me.dummyGraph)
             Me.dummyGraph = Nothing
         End Try
 
@@ -416,12 +417,15 @@ Public Class clsVideoFile
         Dim pfs As FilterState
         hr = MediaControl.Pause()
 
-        If hr <> 0 Then
-            ' Any non-zero result is polled with a zero timeout until the graph reports Paused
-            ' (1). There is no limit, so this call blocks until the pause completes.
+        If hr = 1 Then
+            ' S_FALSE: the pause is still in progress. GetState is polled while it reports the
+            ' state as intermediate, for at most 5 seconds; a failure ends the wait and throws
+            ' below.
+            Dim tries As Integer
             Do
-                hr = MediaControl.GetState(0, pfs)
-            Loop While (hr <> 0) Or (pfs <> 1)
+                hr = MediaControl.GetState(100, pfs)
+                tries += 1
+            Loop While hr = DsResults.S_StateIntermediate And tries < 50
         End If
 
 
@@ -664,6 +668,7 @@ Public Class clsVideoFile
             Next baseFlt
 
             If (Not DsRot Is Nothing) Then
+                DsRot.Dispose()
                 DsRot = Nothing
             End If
         Catch ex As Exception
@@ -705,6 +710,16 @@ Public Class clsVideoFile
             End Try
         End If
 
+        ' The mixer and converter were created on their own, so releasing Graph does not release
+        ' them.
+        If (Not Me.PicMixer Is Nothing) Then
+            If Marshal.IsComObject(Me.PicMixer) Then Marshal.ReleaseComObject(Me.PicMixer)
+            Me.PicMixer = Nothing
+        End If
+        If (Not Me.videoConverter Is Nothing) Then
+            If Marshal.IsComObject(Me.videoConverter) Then Marshal.ReleaseComObject(Me.videoConverter)
+            Me.videoConverter = Nothing
+        End If
         If (Not Me.Graph Is Nothing) Then
             ' Every interface field is a cast of this one runtime callable wrapper, so releasing
             ' Graph drops the wrapper they all share. The other fields are only set to Nothing.
@@ -1060,7 +1075,7 @@ Public Class clsVideoFile
         End If
     End Function
 
-    Public Sub AddOutlineText(ByVal szText As String, ByVal nFontsize As Long, ByVal nCookie As UInteger)
+    Public Sub AddOutlineText(ByVal szText As String, ByVal nFontsize As Long, ByRef nCookie As UInteger)
         Dim pszText As New PICTUREMIXERLib.tagSIZE
         Dim pOverlayProps As PICTUREMIXERLib.OVERLAY_PROPS
         pOverlayProps.bShow = True

@@ -1122,6 +1122,8 @@ Public Class frmMain
     ''' </summary>
     Private Sub StartEncoding()
         If CheckInputFilesExist(txtSubtitleSource.Text, cboVideoSource.Text) = False Then Exit Sub
+        ' A source typed into the combo has not been opened yet.
+        If Video Is Nothing AndAlso Not OpenMediaFile(cboVideoSource.Text) Then Exit Sub
 
         Dim encStartFrame As Integer
         Dim encEndFrame As Integer
@@ -1134,7 +1136,11 @@ Public Class frmMain
             Exit Sub
         End If
 
-        ' Needs at least one subtitle; index 0 throws on an empty list.
+        If lstSubtitle.Count = 0 Then
+            MsgBox("The subtitle file holds no subtitles", MsgBoxStyle.Critical)
+            Exit Sub
+        End If
+
         If CalculateFrames(lstSubtitle(0).TimeIn) >= encEndFrame Then
             MsgBox("The first subtitle in the file is set to appear after the end of the video", MsgBoxStyle.Critical)
             Exit Sub
@@ -1214,10 +1220,10 @@ Public Class frmMain
         If encoder.Failed = False Then
 
             Log("Encoder.Failed = False")
-            ' The drive comes from the first three characters of videoTargetFileName, which
-            ' the save dialog sets, e.g. "D:\video\out.mov" gives "D:\". The number is later
-            ' used as a position in My.Computer.FileSystem.Drives.
-            diskDeviceNumber = GetDiskDeviceNumber(videoTargetFileName.Substring(0, 3))
+            ' The drive comes from the first three characters of the target path, whether
+            ' typed or set by the save dialog, e.g. "D:\video\out.mov" gives "D:\". The number
+            ' is later used as a position in My.Computer.FileSystem.Drives.
+            diskDeviceNumber = GetDiskDeviceNumber(sVideoDst.Substring(0, 3))
 
             DisableScreenControls()
             DisablePlayerControls()
@@ -1404,115 +1410,119 @@ Public Class frmMain
     ''' removed.
     ''' </summary>
     Private Sub OnTimerPicMixerEvent(ByVal source As Object, ByVal e As System.Timers.ElapsedEventArgs)
-        Static busyWithNextFrame As Boolean
+        Static busyWithNextFrame As Integer
 
         ' Past the last subtitle there is nothing left to add, show or remove, and the index
         ' below would be out of range.
         If currentSubtitle > lstSubtitle.Count - 1 Then Exit Sub
 
         ' System.Timers.Timer can raise Elapsed again while an earlier call is still running.
-        ' The static flag makes an overlapping call return at once, so the same image is not
-        ' added or removed twice.
-        If busyWithNextFrame Then Exit Sub
-        busyWithNextFrame = True   ' Prevent triggering this event again before this one has finished
-        Dim currentFrame As Integer
+        ' The static flag, set in one atomic step, makes an overlapping call return at once, so
+        ' the same image is not added or removed twice. Finally clears it even when a tick fails.
+        If Threading.Interlocked.CompareExchange(busyWithNextFrame, 1, 0) = 1 Then Exit Sub
+        Try
+            Dim currentFrame As Integer
 
-        If Not encoder Is Nothing Then
+            If Not encoder Is Nothing Then
 
-            ' The image is built and handed to the encoder once per subtitle, ahead of its in
-            ' frame, so the later show and remove steps only toggle it by cookie.
-            If lstSubtitle(currentSubtitle).Added = False Then
-                Dim videoWidth As Integer
-                Dim videoHeight As Integer
+                ' The image is built and handed to the encoder once per subtitle, ahead of its in
+                ' frame, so the later show and remove steps only toggle it by cookie.
+                If lstSubtitle(currentSubtitle).Added = False Then
+                    Dim videoWidth As Integer
+                    Dim videoHeight As Integer
 
-                videoWidth = encoder.GetWidth()
-                videoHeight = encoder.GetHeight()
+                    videoWidth = encoder.GetWidth()
+                    videoHeight = encoder.GetHeight()
 
-                Dim posX As Integer = 0, posY As Integer = 0
-                Dim outline As Integer
-                outline = lstSubtitle(currentSubtitle).Outline
+                    Dim posX As Integer = 0, posY As Integer = 0
+                    Dim outline As Integer
+                    outline = lstSubtitle(currentSubtitle).Outline
 
-                Dim bmp As Bitmap
+                    Dim bmp As Bitmap
 
-                ' A ZDepth of 0 draws one flat image. Any other value draws the text twice, in
-                ' the two 3D colours with offsets of -bmpZDepth and +bmpZDepth, and merges the
-                ' two into one bitmap.
-                If lstSubtitle(currentSubtitle).ZDepth = 0 Then
-                    bmp = DrawBitmap(videoWidth, videoHeight, lstSubtitle(currentSubtitle).Text, My.Settings.RenderFontColor, outline, 0, lstSubtitle(currentSubtitle).HAlign, posX, posY, lstSubtitle(currentSubtitle).AllItalics, lstSubtitle(currentSubtitle).Row)
-                Else
-                    ' For 3D, posX is irrelevant
-                    Dim bmp1 As Bitmap
-                    Dim bmp2 As Bitmap
-                    Dim bmpZDepth As Single
-                    ' Unit 0 takes ZDepth as it stands. Any other unit treats it as a
-                    ' percentage of the video width, e.g. ZDepth 2 on a 1920-wide video gives
-                    ' an offset of 38.4.
-                    If My.Settings.Render3DDefaultZDepthUnit = 0 Then
-                        bmpZDepth = lstSubtitle(currentSubtitle).ZDepth
+                    ' A ZDepth of 0 draws one flat image. Any other value draws the text twice, in
+                    ' the two 3D colours with offsets of -bmpZDepth and +bmpZDepth, and merges the
+                    ' two into one bitmap.
+                    If lstSubtitle(currentSubtitle).ZDepth = 0 Then
+                        bmp = DrawBitmap(videoWidth, videoHeight, lstSubtitle(currentSubtitle).Text, My.Settings.RenderFontColor, outline, 0, lstSubtitle(currentSubtitle).HAlign, posX, posY, lstSubtitle(currentSubtitle).AllItalics, lstSubtitle(currentSubtitle).Row)
                     Else
-                        bmpZDepth = videoWidth / 100 * lstSubtitle(currentSubtitle).ZDepth
+                        ' For 3D, posX is irrelevant
+                        Dim bmp1 As Bitmap
+                        Dim bmp2 As Bitmap
+                        Dim bmpZDepth As Single
+                        ' Unit 0 takes ZDepth as it stands. Any other unit treats it as a
+                        ' percentage of the video width, e.g. ZDepth 2 on a 1920-wide video gives
+                        ' an offset of 38.4.
+                        If My.Settings.Render3DDefaultZDepthUnit = 0 Then
+                            bmpZDepth = lstSubtitle(currentSubtitle).ZDepth
+                        Else
+                            bmpZDepth = videoWidth / 100 * lstSubtitle(currentSubtitle).ZDepth
+                        End If
+                        bmp1 = DrawBitmap(videoWidth, videoHeight, lstSubtitle(currentSubtitle).Text, My.Settings.Render3DColorOne, outline, -bmpZDepth, lstSubtitle(currentSubtitle).HAlign, posX, posY, lstSubtitle(currentSubtitle).AllItalics, lstSubtitle(currentSubtitle).Row)
+                        bmp2 = DrawBitmap(videoWidth, videoHeight, lstSubtitle(currentSubtitle).Text, My.Settings.Render3DColorTwo, outline, bmpZDepth, lstSubtitle(currentSubtitle).HAlign, posX, posY, lstSubtitle(currentSubtitle).AllItalics, lstSubtitle(currentSubtitle).Row)
+                        bmp = CombineBitmapPixels(bmp1, bmp2, My.Settings.Render3DColorOne)
+                        bmp1.Dispose()
+                        bmp2.Dispose()
                     End If
-                    bmp1 = DrawBitmap(videoWidth, videoHeight, lstSubtitle(currentSubtitle).Text, My.Settings.Render3DColorOne, outline, -bmpZDepth, lstSubtitle(currentSubtitle).HAlign, posX, posY, lstSubtitle(currentSubtitle).AllItalics, lstSubtitle(currentSubtitle).Row)
-                    bmp2 = DrawBitmap(videoWidth, videoHeight, lstSubtitle(currentSubtitle).Text, My.Settings.Render3DColorTwo, outline, bmpZDepth, lstSubtitle(currentSubtitle).HAlign, posX, posY, lstSubtitle(currentSubtitle).AllItalics, lstSubtitle(currentSubtitle).Row)
-                    bmp = CombineBitmapPixels(bmp1, bmp2, My.Settings.Render3DColorOne)
+
+                    Dim tempFile As String
+                    ' The bitmap reaches the encoder through a temporary PNG file. That file is
+                    ' deleted right after AddImage and SetItemPos, so the encoder must have read
+                    ' it by then.
+                    tempFile = My.Computer.FileSystem.GetTempFileName()
+                    bmp.Save(tempFile, Drawing.Imaging.ImageFormat.Png)
+
+                    Dim bRes As Boolean
+                    Dim eRes As Int32
+                    ' The cookie is what the later SetItemPos, ShowHideImage and RemoveImage calls
+                    ' use to address this image.
+                    eRes = encoder.AddImage(tempFile, lstSubtitle(currentSubtitle).Cookie)
+                    encoder.SetItemPos(lstSubtitle(currentSubtitle).Cookie, posX, posY)
+                    lstSubtitle(currentSubtitle).Added = True   ' Flag to indicate that the subtitle has been added to the encoder
+                    bmp.Dispose()
+
+                    My.Computer.FileSystem.DeleteFile(tempFile)
                 End If
 
-                Dim tempFile As String
-                ' The bitmap reaches the encoder through a temporary PNG file. That file is
-                ' deleted right after AddImage and SetItemPos, so the encoder must have read
-                ' it by then.
-                tempFile = My.Computer.FileSystem.GetTempFileName()
-                bmp.Save(tempFile, Drawing.Imaging.ImageFormat.Png)
-
-                Dim bRes As Boolean
-                Dim eRes As Int32
-                ' The cookie is what the later SetItemPos, ShowHideImage and RemoveImage calls
-                ' use to address this image.
-                eRes = encoder.AddImage(tempFile, lstSubtitle(currentSubtitle).Cookie)
-                encoder.SetItemPos(lstSubtitle(currentSubtitle).Cookie, posX, posY)
-                lstSubtitle(currentSubtitle).Added = True   ' Flag to indicate that the subtitle has been added to the encoder
-                bmp.Dispose()
-
-                My.Computer.FileSystem.DeleteFile(tempFile)
-            End If
-
-            ' The sync offset is subtracted from the counter, so a positive offset delays
-            ' every subtitle: with offset 2 and a frame count of 102, currentFrame is 100.
-            If encoderTimingMethod = ENCODER_TIMING_FRAME_IN Then
-                currentFrame = encoder.frameCountIn - My.Settings.EncoderSubtitleSyncOffset
-            ElseIf encoderTimingMethod = ENCODER_TIMING_FRAME_OUT Then
-                currentFrame = encoder.frameCountOut - My.Settings.EncoderSubtitleSyncOffset
-            ElseIf encoderTimingMethod = ENCODER_TIMING_POSITION Then
-                ' Without a readable current position, the position method falls back to the
-                ' input frame count, the same as method 0.
-                If videoCanGetCurrentPos Then
-                    Dim lPos As Double
-                    lPos = encoder.GetPositionSeeking
-                    currentFrame = PositionToFrames(lPos, oneFrameinSecs) - My.Settings.EncoderSubtitleSyncOffset
-                Else
+                ' The sync offset is subtracted from the counter, so a positive offset delays
+                ' every subtitle: with offset 2 and a frame count of 102, currentFrame is 100.
+                If encoderTimingMethod = ENCODER_TIMING_FRAME_IN Then
                     currentFrame = encoder.frameCountIn - My.Settings.EncoderSubtitleSyncOffset
+                ElseIf encoderTimingMethod = ENCODER_TIMING_FRAME_OUT Then
+                    currentFrame = encoder.frameCountOut - My.Settings.EncoderSubtitleSyncOffset
+                ElseIf encoderTimingMethod = ENCODER_TIMING_POSITION Then
+                    ' Without a readable current position, the position method falls back to the
+                    ' input frame count, the same as method 0.
+                    If videoCanGetCurrentPos Then
+                        Dim lPos As Double
+                        lPos = encoder.GetPositionSeeking
+                        currentFrame = PositionToFrames(lPos, oneFrameinSecs) - My.Settings.EncoderSubtitleSyncOffset
+                    Else
+                        currentFrame = encoder.frameCountIn - My.Settings.EncoderSubtitleSyncOffset
+                    End If
                 End If
-            End If
 
-            ' The image is visible from FramesIn up to but not including FramesOut: FramesIn
-            ' 100 and FramesOut 150 show it at frames 100 to 149 and remove it at 150.
-            If currentFrame >= lstSubtitle(currentSubtitle).FramesIn And currentFrame < lstSubtitle(currentSubtitle).FramesOut Then
-                If lstSubtitle(currentSubtitle).Shown = False Then
-                    encoder.ShowHideImage(lstSubtitle(currentSubtitle).Cookie, 1)
-                    lstSubtitle(currentSubtitle).Shown = True
+                ' The image is visible from FramesIn up to but not including FramesOut: FramesIn
+                ' 100 and FramesOut 150 show it at frames 100 to 149 and remove it at 150.
+                If currentFrame >= lstSubtitle(currentSubtitle).FramesIn And currentFrame < lstSubtitle(currentSubtitle).FramesOut Then
+                    If lstSubtitle(currentSubtitle).Shown = False Then
+                        encoder.ShowHideImage(lstSubtitle(currentSubtitle).Cookie, 1)
+                        lstSubtitle(currentSubtitle).Shown = True
+                    End If
+                ElseIf currentFrame >= lstSubtitle(currentSubtitle).FramesOut Then
+                    If lstSubtitle(currentSubtitle).Removed = False Then
+                        encoder.RemoveImage(lstSubtitle(currentSubtitle).Cookie)
+                        lstSubtitle(currentSubtitle).Removed = True
+                        ' At most one subtitle is finished per tick; the next one is picked up on
+                        ' the following tick.
+                        currentSubtitle += 1
+                    End If
                 End If
-            ElseIf currentFrame >= lstSubtitle(currentSubtitle).FramesOut Then
-                If lstSubtitle(currentSubtitle).Removed = False Then
-                    encoder.RemoveImage(lstSubtitle(currentSubtitle).Cookie)
-                    lstSubtitle(currentSubtitle).Removed = True
-                    ' At most one subtitle is finished per tick; the next one is picked up on
-                    ' the following tick.
-                    currentSubtitle += 1
-                End If
-            End If
 
-        End If
-        busyWithNextFrame = False 'the bit about preventing retriguring the event
+            End If
+        Finally
+            busyWithNextFrame = 0 'the bit about preventing retriguring the event
+        End Try
 
     End Sub
 
@@ -1762,6 +1772,7 @@ Public Class frmMain
         Dim cookie As UInt32
         eres = Video.AddImage(tempFile, cookie)
         Video.SetItemPos(cookie, xPos, yPos)
+        My.Computer.FileSystem.DeleteFile(tempFile)
 
         Video.ShowHideImage(cookie, 1)
         If Video.GetState = 1 Then

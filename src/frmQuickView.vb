@@ -380,7 +380,8 @@ Public Class frmQuickView
       'Check to see if screen is beyond last screen 
       If inFrame > lastFrame Then Exit For
 
-      For counter = inFrame To outFrame
+      ' Frames past the last range keep its offset, which RealOffset(lastFrame) already holds.
+      For counter = inFrame To Math.Min(outFrame, lastFrame)
         If Not ComboItemExists(RealOffset(counter), cmbOffsets) Then
           cmbOffsets.Items.Add(RealOffset(counter))
         End If

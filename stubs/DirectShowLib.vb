@@ -179,6 +179,13 @@ Namespace DirectShowLib
         End Operator
     End Class
 
+    ''' <summary>
+    ''' DirectShow success codes the code tests for by name.
+    ''' </summary>
+    Public NotInheritable Class DsResults
+        Public Const S_StateIntermediate As Integer = &H40237
+    End Class
+
     Public NotInheritable Class DsError
         ''' <summary>
         ''' Throws for a failure HRESULT (negative); success codes, S_FALSE among them, pass.

@@ -8,6 +8,7 @@ Public Class EncodeTests
     Private ReadOnly target As String = Make.TempFile(".mov")
     Private ReadOnly subtitleArea As New Rectangle(0, 120, 320, 120)
     Private ReadOnly noticeArea As New Rectangle(0, 0, 320, 40)
+    Private ReadOnly srt As String = Make.Srt("1" & vbLf & "00:00:00,400 --> 00:00:01,200" & vbLf & "Hello there" & vbLf & vbLf, New Text.UTF8Encoding(False))
 
     Public Sub New()
         form = StartMain()
@@ -17,16 +18,19 @@ Public Class EncodeTests
     ''' Opens the clip, imports one SubRip subtitle from frame 10 up to frame 30 and picks the target.
     ''' </summary>
     Private Sub Prepare(ByVal frames As Integer)
-        Dim srt As String = "1" & vbLf & "00:00:00,400 --> 00:00:01,200" & vbLf & "Hello there" & vbLf & vbLf
         OpenClip(form, Make.Avi(frames))
-        spotqte.My.MySettings.Default.LastSubtitleFileFilterIndex = spotqte.Globals.FILTER_SRT
-        Using New Dialogs(Dialogs.PickFile(Make.Srt(srt, New Text.UTF8Encoding(False))), Dialogs.Press("OK"), Dialogs.Press("OK"))
-            form.btnSubtitleSource.PerformClick()
-        End Using
+        ImportSubtitle()
         Using New Dialogs(Dialogs.PickFile(target))
             form.btnVideoTarget.PerformClick()
         End Using
         Assert.True(form.btnEncode.Enabled)
+    End Sub
+
+    Private Sub ImportSubtitle()
+        spotqte.My.MySettings.Default.LastSubtitleFileFilterIndex = spotqte.Globals.FILTER_SRT
+        Using New Dialogs(Dialogs.PickFile(srt), Dialogs.Press("OK"), Dialogs.Press("OK"))
+            form.btnSubtitleSource.PerformClick()
+        End Using
     End Sub
 
     Private Function Encode(ByVal ParamArray answers() As Action(Of Form)) As List(Of String)
@@ -120,6 +124,38 @@ Public Class EncodeTests
         Assert.Contains("Video source file and target file cannot be the same", Encode(Dialogs.Press("OK")))
         Assert.Equal(0, New FileInfo(target).Length)
         Assert.True(form.btnEncode.Enabled AndAlso Not form.IsVideoNothing())
+        form.txtVideoTarget.Text = target
+        ImportTests.Import(form, Make.Srt("", Text.Encoding.ASCII), spotqte.Globals.FILTER_SRT, Dialogs.Press("OK"))
+        Assert.Contains("The subtitle file holds no subtitles", Encode(Dialogs.Press("OK")))
+    End Sub
+
+    ''' <summary>
+    ''' A source and a target typed into their boxes, neither opened nor picked in a dialog. With
+    ''' no source open, the subtitles' frame rate needs a Yes.
+    ''' </summary>
+    <Fact>
+    Public Sub TypedSourceAndTargetAreEncoded()
+        form.cboVideoSource.Text = Make.Avi(50)
+        spotqte.My.MySettings.Default.LastSubtitleFileFilterIndex = spotqte.Globals.FILTER_SRT
+        Using New Dialogs(Dialogs.PickFile(srt), Dialogs.Press("OK"), Dialogs.Press("Yes"), Dialogs.Press("OK"))
+            form.btnSubtitleSource.PerformClick()
+        End Using
+        form.txtVideoTarget.Text = target
+        Assert.Contains("Encoding complete", Encode(Dialogs.Press("OK")))
+        Assert.Equal(50, Make.Frames(target).Count)
+    End Sub
+
+    ''' <summary>
+    ''' RenderBorderBlur passes of the blur feather the outline: more of its pixels are partly
+    ''' transparent.
+    ''' </summary>
+    <Fact>
+    Public Sub ABorderBlurFeathersTheOutline()
+        Prepare(50)
+        Dim partlyTransparent As Func(Of Bitmap, Integer) = Function(b) (From y In Enumerable.Range(0, b.Height) From x In Enumerable.Range(0, b.Width) Where b.GetPixel(x, y).A > 0 AndAlso b.GetPixel(x, y).A < 255).Count()
+        Dim sharp As Integer = partlyTransparent(spotqte.Globals.DrawBitmap(320, 240, "Hello there", Color.White, 128, 0, 2))
+        spotqte.My.MySettings.Default.RenderBorderBlur = 2
+        Assert.InRange(partlyTransparent(spotqte.Globals.DrawBitmap(320, 240, "Hello there", Color.White, 128, 0, 2)), sharp + 100, Integer.MaxValue)
     End Sub
 
     <Fact>

@@ -188,6 +188,7 @@ Friend Module Ui
         spotqte.My.MySettings.Default.Reset()
         spotqte.Files.lstSubtitle = Nothing
         spotqte.Globals.currentSubtitle = 0
+        spotqte.Globals.videoTargetFileName = Nothing
     End Sub
 End Module
 

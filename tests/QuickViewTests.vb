@@ -111,13 +111,13 @@ Public Class QuickViewTests
     End Sub
 
     ''' <summary>
-    ''' The ranges: frames 0 to 400 at depth 2, 401 to 600 at 4.5. The second subtitle (375 to 425)
-    ''' spans both.
+    ''' The ranges: frames 0 to 400 at depth 2, 401 to 540 at 4.5. The second subtitle (375 to 425)
+    ''' spans both; the third (500 to 550) runs past the last range.
     ''' </summary>
     <Fact>
     Public Sub ZPositionRangesSetDepthsAndReportConflicts()
         Dim ranges As String = Make.Spot({New SpotSub With {.InCue = "00000000", .OutCue = "00001600", .Text = "2"},
-                                          New SpotSub With {.InCue = "00001601", .OutCue = "00002400", .Text = "4.5"}})
+                                          New SpotSub With {.InCue = "00001601", .OutCue = "00002115", .Text = "4.5"}})
         Dim depths As String() = Nothing
         Dim messages As List(Of String) = View(Sub(f)
                                                    f.mnuLoadZPositionRanges.PerformClick()
