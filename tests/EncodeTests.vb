@@ -19,18 +19,11 @@ Public Class EncodeTests
     ''' </summary>
     Private Sub Prepare(ByVal frames As Integer)
         OpenClip(form, Make.Avi(frames))
-        ImportSubtitle()
+        ImportTests.Import(form, srt, spotqte.Globals.FILTER_SRT, Dialogs.Press("OK"))
         Using New Dialogs(Dialogs.PickFile(target))
             form.btnVideoTarget.PerformClick()
         End Using
         Assert.True(form.btnEncode.Enabled)
-    End Sub
-
-    Private Sub ImportSubtitle()
-        spotqte.My.MySettings.Default.LastSubtitleFileFilterIndex = spotqte.Globals.FILTER_SRT
-        Using New Dialogs(Dialogs.PickFile(srt), Dialogs.Press("OK"), Dialogs.Press("OK"))
-            form.btnSubtitleSource.PerformClick()
-        End Using
     End Sub
 
     Private Function Encode(ByVal ParamArray answers() As Action(Of Form)) As List(Of String)
@@ -136,10 +129,7 @@ Public Class EncodeTests
     <Fact>
     Public Sub TypedSourceAndTargetAreEncoded()
         form.cboVideoSource.Text = Make.Avi(50)
-        spotqte.My.MySettings.Default.LastSubtitleFileFilterIndex = spotqte.Globals.FILTER_SRT
-        Using New Dialogs(Dialogs.PickFile(srt), Dialogs.Press("OK"), Dialogs.Press("Yes"), Dialogs.Press("OK"))
-            form.btnSubtitleSource.PerformClick()
-        End Using
+        ImportTests.Import(form, srt, spotqte.Globals.FILTER_SRT, Dialogs.Press("Yes"), Dialogs.Press("OK"))
         form.txtVideoTarget.Text = target
         Assert.Contains("Encoding complete", Encode(Dialogs.Press("OK")))
         Assert.Equal(50, Make.Frames(target).Count)
