@@ -191,9 +191,9 @@ Module Globals
             If lineCount <= 0 Then lineCount = 1
 
             ' ALTERNATE METHOD
-            Dim training As Integer = (mB - mC - ((sA.Length * emHeightPixel) - lSp)) / lineCount
+            Dim rowStep As Integer = (mB - mC - ((sA.Length * emHeightPixel) - lSp)) / lineCount
 
-            Dim yPosSrc As Single = mB - ((sA.Length * emHeightPixel) - (emHeightPixel * elCount)) - ((rowNumber * training)) - (lSp * ((sA.Length - 1) - elCount))
+            Dim yPosSrc As Single = mB - ((sA.Length * emHeightPixel) - (emHeightPixel * elCount)) - ((rowNumber * rowStep)) - (lSp * ((sA.Length - 1) - elCount))
 
             'this should force line one at the ceiling margin if it's row Number is higher than 11/5.5
             ' this could only be an issue for existing spt files produced on version 1.0 with more than one line per subtitle. If it all, i think.
@@ -381,9 +381,9 @@ Module Globals
             End If
             Dim lineCount As Integer = MAX_LINES - sA.Length
             If lineCount <= 0 Then lineCount = 1
-            Dim training As Integer = (mB - mC - ((sA.Length * emHeightPixel) - lSp)) / lineCount
+            Dim rowStep As Integer = (mB - mC - ((sA.Length * emHeightPixel) - lSp)) / lineCount
 
-            Dim yPosSrc As Single = mB - ((sA.Length * emHeightPixel) - (emHeightPixel * elCount)) - (rowNumber * training) - (lSp * ((sA.Length - 1) - elCount))
+            Dim yPosSrc As Single = mB - ((sA.Length * emHeightPixel) - (emHeightPixel * elCount)) - (rowNumber * rowStep) - (lSp * ((sA.Length - 1) - elCount))
             If newMarginCeiling AndAlso elCount = 0 Then yPosSrc = mC
             If yPosSrc < mC Then yPosSrc = mC
 

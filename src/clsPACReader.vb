@@ -58,7 +58,7 @@ Module clsPACReader
 
     <DllImport("UniPAC.dll", EntryPoint:="UniPACTranscodeTo", CallingConvention:=CallingConvention.Cdecl)> _
     Public Function UniPACTranscodeTo(ByVal uniPacHandle As Integer, ByVal transcoderHandle As Integer, _
-        ByVal scrData As Byte(), ByVal srcCount As Integer, ByRef toFill As Byte, _
+        ByVal srcData As Byte(), ByVal srcCount As Integer, ByRef toFill As Byte, _
         ByVal maxChars As Integer, ByRef bytesEaten As Integer, ByRef charsMade As Integer) As Integer
 
     End Function
@@ -78,7 +78,7 @@ Module clsPACReader
         ByVal maxChars As Integer, ByRef bytesEaten As Integer, ByRef charsMade As Integer, ByVal charSizes As String) As Integer
 
     Private Declare Ansi Function stdUniPACTranscodeTo Lib "UniPAC.dll" (ByVal uniPacHandle As Integer, ByVal transcoderHandle As Integer, _
-        ByVal scrData As Byte(), ByVal srcCount As Integer, ByRef toFill As Byte, _
+        ByVal srcData As Byte(), ByVal srcCount As Integer, ByRef toFill As Byte, _
         ByVal maxChars As Integer, ByRef bytesEaten As Integer, ByRef charsMade As Integer) As Integer
 
     Private Declare Ansi Function stdUniPACNormalise Lib "UniPAC.dll" (ByVal uniPacHandle As Integer, ByRef srcData As Byte(), ByVal srcCount As Integer, _

@@ -20,7 +20,7 @@ Partial Class frmEncoderSettings
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmEncoderSettings))
-        Me.labeAudiolFormat = New System.Windows.Forms.Label
+        Me.labelAudioFormat = New System.Windows.Forms.Label
         Me.cboAudioFormat = New System.Windows.Forms.ComboBox
         Me.cboChannels = New System.Windows.Forms.ComboBox
         Me.labelChannels = New System.Windows.Forms.Label
@@ -58,16 +58,16 @@ Partial Class frmEncoderSettings
         CType(Me.txtFreeDiskSpaceLimit, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
-        'labeAudiolFormat
+        'labelAudioFormat
         '
-        Me.labeAudiolFormat.AutoSize = True
-        Me.labeAudiolFormat.Location = New System.Drawing.Point(15, 20)
-        Me.labeAudiolFormat.Margin = New System.Windows.Forms.Padding(3)
-        Me.labeAudiolFormat.Name = "labeAudiolFormat"
-        Me.labeAudiolFormat.Size = New System.Drawing.Size(73, 13)
-        Me.labeAudiolFormat.TabIndex = 0
-        Me.labeAudiolFormat.Text = "Audio format:"
-        Me.labeAudiolFormat.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.labelAudioFormat.AutoSize = True
+        Me.labelAudioFormat.Location = New System.Drawing.Point(15, 20)
+        Me.labelAudioFormat.Margin = New System.Windows.Forms.Padding(3)
+        Me.labelAudioFormat.Name = "labelAudioFormat"
+        Me.labelAudioFormat.Size = New System.Drawing.Size(73, 13)
+        Me.labelAudioFormat.TabIndex = 0
+        Me.labelAudioFormat.Text = "Audio format:"
+        Me.labelAudioFormat.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
         '
         'cboAudioFormat
         '
@@ -337,7 +337,7 @@ Partial Class frmEncoderSettings
         Me.GroupBox2.Controls.Add(Me.labelChannels)
         Me.GroupBox2.Controls.Add(Me.cboSampleRate)
         Me.GroupBox2.Controls.Add(Me.cboChannels)
-        Me.GroupBox2.Controls.Add(Me.labeAudiolFormat)
+        Me.GroupBox2.Controls.Add(Me.labelAudioFormat)
         Me.GroupBox2.Location = New System.Drawing.Point(6, 163)
         Me.GroupBox2.Margin = New System.Windows.Forms.Padding(0)
         Me.GroupBox2.Name = "GroupBox2"
@@ -472,7 +472,7 @@ Partial Class frmEncoderSettings
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents labeAudiolFormat As System.Windows.Forms.Label
+    Friend WithEvents labelAudioFormat As System.Windows.Forms.Label
     Friend WithEvents cboAudioFormat As System.Windows.Forms.ComboBox
     Friend WithEvents cboChannels As System.Windows.Forms.ComboBox
     Friend WithEvents labelChannels As System.Windows.Forms.Label
