@@ -144,7 +144,7 @@ Module Files
     ''' subtitle, in the same order.
     ''' </summary>
     Public Structure ExtraSpotData
-        <VBFixedString(11)> Public ForcedAlign As String
+        <VBFixedString(MAX_LINES)> Public ForcedAlign As String
         Public KaraokeData As Integer
         Public KaraokeGenTimeIn As Integer
         Public KaraokeGenTimeOut As Integer

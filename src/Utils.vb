@@ -1288,11 +1288,11 @@ Module Utils
     ''' </summary>
     Public Function GetEncodingFromIndex(ByVal index As Integer) As Encoding
         Select Case index
-            Case 0
+            Case ENCODING_DEFAULT
                 Return Encoding.Default
-            Case 1
+            Case ENCODING_UNICODE
                 Return Encoding.Unicode
-            Case 2
+            Case ENCODING_UTF8
                 Return Encoding.UTF8
         End Select
     End Function

@@ -22,5 +22,5 @@ Public Class clsSubtitleTemplate
     Public Added As Boolean
     Public Removed As Boolean
     Public Shown As Boolean
-    <VBFixedString(11)> Public ForcedAlign As String = "00000000000"
+    <VBFixedString(MAX_LINES)> Public ForcedAlign As String = "00000000000"
 End Class

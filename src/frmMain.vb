@@ -828,12 +828,12 @@ Public Class frmMain
         lstSubtitle = New List(Of clsSubtitleTemplate)
 
         Select Case importFileType
-            Case 1 ' .spot
+            Case FILTER_SPOT ' .spot
                 If Not OpenSpotFile(fileName) Then
                     MsgBox(errString)
                     Return False
                 End If
-            Case 2 ' .pac
+            Case FILTER_PAC ' .pac
                 Dim cancel As Boolean
                 ' When the loader sets cancel, no error message is shown.
                 If Not OpenPACFile(fileName, cancel) Then
@@ -842,12 +842,12 @@ Public Class frmMain
                     End If
                     Return False
                 End If
-            Case 3 ' .stl
+            Case FILTER_EBU ' .stl
                 If Not OpenEBUFile(fileName) Then
                     MsgBox(errString)
                     Return False
                 End If
-            Case 4 ' .srt
+            Case FILTER_SRT ' .srt
                 ' Get the encoding of the file
                 frmGetFileEncoding.fileToAdd = fileName
                 ' .srt files need a text encoding chosen by the user; cancelling that dialog

@@ -151,7 +151,7 @@ Public Class frmQuickView
     Dim index As Integer
     For Each index In SubtitleListView.SelectedIndices
       lstSubtitle(index).HAlign = 0
-      SubtitleListView.Items(index).SubItems(4).Text = "Left"
+      SubtitleListView.Items(index).SubItems(LV_HALIGN).Text = "Left"
     Next
 
   End Sub
@@ -161,7 +161,7 @@ Public Class frmQuickView
     Dim index As Integer
     For Each index In SubtitleListView.SelectedIndices
       lstSubtitle(index).HAlign = 1
-      SubtitleListView.Items(index).SubItems(4).Text = "Right"
+      SubtitleListView.Items(index).SubItems(LV_HALIGN).Text = "Right"
     Next
 
   End Sub
@@ -171,7 +171,7 @@ Public Class frmQuickView
     Dim index As Integer
     For Each index In SubtitleListView.SelectedIndices
       lstSubtitle(index).HAlign = 2
-      SubtitleListView.Items(index).SubItems(4).Text = "Centre"
+      SubtitleListView.Items(index).SubItems(LV_HALIGN).Text = "Centre"
     Next
 
   End Sub
@@ -181,7 +181,7 @@ Public Class frmQuickView
     Dim index As Integer
     For Each index In SubtitleListView.SelectedIndices
       lstSubtitle(index).Outline = &H80
-      SubtitleListView.Items(index).SubItems(6).Text = "None"
+      SubtitleListView.Items(index).SubItems(LV_OUTLINE).Text = "None"
     Next
 
   End Sub
@@ -191,7 +191,7 @@ Public Class frmQuickView
     Dim index As Integer
     For Each index In SubtitleListView.SelectedIndices
       lstSubtitle(index).Outline = &H82
-      SubtitleListView.Items(index).SubItems(6).Text = "Boxed outline"
+      SubtitleListView.Items(index).SubItems(LV_OUTLINE).Text = "Boxed outline"
     Next
 
   End Sub
@@ -201,7 +201,7 @@ Public Class frmQuickView
     Dim index As Integer
     For Each index In SubtitleListView.SelectedIndices
       lstSubtitle(index).Outline = &H83
-      SubtitleListView.Items(index).SubItems(6).Text = "Ghost boxed outline"
+      SubtitleListView.Items(index).SubItems(LV_OUTLINE).Text = "Ghost boxed outline"
     Next
 
   End Sub
@@ -211,7 +211,7 @@ Public Class frmQuickView
     Dim index As Integer
     For Each index In SubtitleListView.SelectedIndices
       lstSubtitle(index).Outline = &H84
-      SubtitleListView.Items(index).SubItems(6).Text = "Stripe outline"
+      SubtitleListView.Items(index).SubItems(LV_OUTLINE).Text = "Stripe outline"
     Next
 
   End Sub
@@ -221,7 +221,7 @@ Public Class frmQuickView
     Dim index As Integer
     For Each index In SubtitleListView.SelectedIndices
       lstSubtitle(index).Outline = &H85
-      SubtitleListView.Items(index).SubItems(6).Text = "Ghost stripe outline"
+      SubtitleListView.Items(index).SubItems(LV_OUTLINE).Text = "Ghost stripe outline"
     Next
 
   End Sub
@@ -453,12 +453,12 @@ Public Class frmQuickView
       numLines = lstSubtitle(rowIndex).Text.Split(Chr(13)).Length - 1
       ' The stored row is measured from row 11 and reduced by one per extra line. For example,
       ' code 1 with two lines gives 10 - 1 = 9. A negative result is clamped to 0.
-      rowPosition = Math.Abs(rowCode - 11) - numLines
+      rowPosition = Math.Abs(rowCode - MAX_LINES) - numLines
       If rowPosition < 0 Then rowPosition = 0
       lstSubtitle(rowIndex).Row = rowPosition
       ' The column shows the chosen code, while LoadQuickView shows RowCodeReadable of the stored
       ' row.
-      SubtitleListView.Items(rowIndex).SubItems(5).Text = rowCode.ToString
+      SubtitleListView.Items(rowIndex).SubItems(LV_ROW).Text = rowCode.ToString
     Next
 
   End Sub
